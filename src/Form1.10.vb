@@ -6,11 +6,17 @@ Partial Public Class Form1
 
     Friend WithEvents txt014freq As System.Windows.Forms.TextBox
     Friend WithEvents txtRF014ser As System.Windows.Forms.TextBox
+    Friend WithEvents txtROM As System.Windows.Forms.TextBox
     Friend WithEvents txt014dev As System.Windows.Forms.TextBox
     Friend WithEvents txt014fskErr As System.Windows.Forms.TextBox
     Friend WithEvents txt014Pow As System.Windows.Forms.TextBox
     Friend WithEvents txtAdjFreq As System.Windows.Forms.TextBox
+    Friend WithEvents txtAdjPowH As System.Windows.Forms.TextBox
+    Friend WithEvents txtAdjPowL As System.Windows.Forms.TextBox
+    Friend WithEvents txtAdjPowM As System.Windows.Forms.TextBox
     Friend WithEvents txtLossAdj As System.Windows.Forms.TextBox
+    Friend WithEvents txtLastVoiceNumber As System.Windows.Forms.TextBox
+    Friend WithEvents txtLossTest As System.Windows.Forms.TextBox
     Friend WithEvents grpModel As System.Windows.Forms.GroupBox
     Friend WithEvents rdoModelBU70D As System.Windows.Forms.RadioButton
     Friend WithEvents txtAdjFreq2 As System.Windows.Forms.TextBox
@@ -25,11 +31,19 @@ Partial Public Class Form1
 
     Dim deviceHandle As IntPtr
     Dim _lastStatus As RF014Status
+    Dim useCustomeBaseband As Boolean
+    Dim strPatternFile As String
+    Dim isBusy As Boolean
 
     Dim strRx As String
+    Dim strLastValidBerString As String
     Dim dblFreqAdj As Double
+    Dim dblFreqTest As Double
 
     Private txtAdjPow() As System.Windows.Forms.TextBox
+    Private txtTestPow(), txtTestAcpr(), txtTestHarm() As System.Windows.Forms.TextBox
+    Private chkAdjPow(), chkTestPow(), chkTestAcpr(), chkTestHarm() As System.Windows.Forms.CheckBox
+    Dim arIndex2Watt() As String = {"1W", "2W", "5W"}
 
 
 #Region "RF014 Control Function"

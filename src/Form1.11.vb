@@ -18,6 +18,8 @@ Partial Public Class Form1
     Friend WithEvents txtAdjDev As System.Windows.Forms.TextBox
     Friend WithEvents txtAdjSens As System.Windows.Forms.TextBox
     Friend WithEvents txtAdjBatt1 As System.Windows.Forms.TextBox
+    Friend WithEvents txtAdjBER As System.Windows.Forms.TextBox
+    Friend WithEvents txtAdjBERbt As System.Windows.Forms.TextBox
     Friend WithEvents txtAdjSmt212 As System.Windows.Forms.TextBox
     Friend WithEvents txtAdjSmt21 As System.Windows.Forms.TextBox
     Friend WithEvents txtAdjAGCstop As System.Windows.Forms.TextBox
@@ -25,6 +27,7 @@ Partial Public Class Form1
     Friend WithEvents rdoModelS70 As System.Windows.Forms.RadioButton
     Friend WithEvents rdoModelDPX1 As System.Windows.Forms.RadioButton
     Friend WithEvents rdoModelDC46 As System.Windows.Forms.RadioButton
+    Friend WithEvents rdoModelDC15 As System.Windows.Forms.RadioButton
     Friend WithEvents rdoModelBU60D As System.Windows.Forms.RadioButton
     Friend WithEvents txtAdjVox As System.Windows.Forms.TextBox
     Friend WithEvents txtAdjDev2 As System.Windows.Forms.TextBox
@@ -32,6 +35,7 @@ Partial Public Class Form1
     Friend WithEvents rdoModelS71 As System.Windows.Forms.RadioButton
     Friend WithEvents txtAdjDevBT As System.Windows.Forms.TextBox
     Friend WithEvents rdoModelGSCR As System.Windows.Forms.RadioButton
+    Friend WithEvents rdoModelGen As System.Windows.Forms.RadioButton
     Friend WithEvents rdoModelSTJRT As System.Windows.Forms.RadioButton
     Friend WithEvents rdoModelGSCRT As System.Windows.Forms.RadioButton
 

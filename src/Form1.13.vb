@@ -420,7 +420,7 @@ Partial Public Class Form1
     ''' Disabling the timer here is what ends the loop in Wait. Without this line Wait never
     ''' returns.
     ''' </summary>
-    Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer1.Tick
         Timer1.Enabled = False
     End Sub
 
@@ -439,13 +439,13 @@ Partial Public Class Form1
         Return (0)
     End Function
 
-    Private Sub cmbCHadj_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub cmbCHadj_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbCHadj.SelectedIndexChanged
         ' Reads up to ten characters from position 8 of the channel text as MHz and converts to
         ' Hz. For example, "421.8125" gives 421812500. Text with no number there gives 0 Hz.
         dblFreqAdj = Val(Mid(cmbCHadj.Text, 8, 10)) * 1000000
     End Sub
 
-    Private Sub cmbCHtest_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub cmbCHtest_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbCHtest.SelectedIndexChanged
         ' Same conversion as the adjustment channel. The result drives the carrier-sense, AGC and
         ' teardown frequencies.
         dblFreqTest = Val(Mid(cmbCHtest.Text, 8, 10)) * 1000000
@@ -514,6 +514,8 @@ Partial Public Class Form1
         chkTestHarm(0).Checked = val
 
     End Sub
+
+    Delegate Sub RunHandler()
 
     ''' <summary>
     ''' Modes: 0 white for cleared, 1 blue for pass, 2 red for fail, 3 green for in progress, 4

@@ -194,7 +194,7 @@ Partial Public Class Form1
         txtFC.Text = txtFC.Text & File_Check("var.h", 2) & vbCrLf
     End Sub
 
-    Private Sub btnStop_Click(sender As Object, e As EventArgs)
+    Private Sub btnStop_Click(sender As Object, e As EventArgs) Handles btnStop.Click
         btnStop.Enabled = False
     End Sub
 
@@ -381,7 +381,7 @@ Partial Public Class Form1
     ''' test mode, then set the generator output. Every exit, including a failed connect, goes
     ''' through Finish, which closes the serial port.
     ''' </summary>
-    Private Sub btnTestHowling_Click(sender As Object, e As EventArgs)
+    Private Sub btnTestHowling_Click(sender As Object, e As EventArgs) Handles btnTestHowling.Click
         Dim chNo As String
 
         WriteText(txtProgress, 3, "Start Howling test", "")
@@ -420,7 +420,7 @@ Partial Public Class Form1
         _serialIo.SioClose()
     End Sub
 
-    Private Sub btnTestCS_Click(sender As Object, e As EventArgs)
+    Private Sub btnTestCS_Click(sender As Object, e As EventArgs) Handles btnTestCS.Click
         Dim chNo As String
 
         WriteText(txtProgress, 3, "Start CS test", "")

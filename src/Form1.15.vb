@@ -140,7 +140,7 @@ KEKKA:
         txtFC.Text = strTemp
     End Sub
 
-    Private Sub btnReadSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnReadSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnReadSave.Click
         saveCSV(0)
     End Sub
 
@@ -255,7 +255,7 @@ KEKKA:
         SetControl(True)
     End Sub
 
-    Private Sub btnSaveCheckedItem_Click(sender As Object, e As EventArgs)
+    Private Sub btnSaveCheckedItem_Click(sender As Object, e As EventArgs) Handles btnSaveCheckedItem.Click
         Dim strCommand As String
         WriteText(Me.txtProgress, 0, "", "")
 
@@ -292,7 +292,7 @@ KEKKA:
         End If
     End Sub
 
-    Private Sub btnSave_Click(sender As Object, e As EventArgs)
+    Private Sub btnSave_Click(sender As Object, e As EventArgs) Handles btnSave.Click
         saveCSV(2)
     End Sub
 
@@ -541,7 +541,7 @@ KEKKA:
         _serialIo.SioClose()
     End Sub
 
-    Private Sub btnBKwrite_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnBKwrite_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnBKwrite.Click
 
         'モデルセレクト
         strRx = _serialIo.SioSendData("AL~DJ-DPS70", 100)

@@ -11,7 +11,7 @@ Imports System.Threading
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
-    Private Sub btnBK2write_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub btnBK2write_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles btnBK2write.Click
 
         strRx = _serialIo.SioSendData("AL~DJ-DPS70", 100)
         If strRx = "" Then Exit Sub
@@ -121,7 +121,7 @@ FIN_:
 
     End Sub
 
-    Private Sub btnAllWrite_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub btnAllWrite_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles btnAllWrite.Click
 
         Dim flgCommand As Integer, i As Long
         Dim strAdr As String
@@ -319,11 +319,11 @@ FIN_:
 
     End Sub
 
-    Private Sub txtROM_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub txtROM_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txtROM.TextChanged
 
     End Sub
 
-    Private Sub txtProgress_DoubleClick(ByVal eventSender As Object, ByVal eventArgs As EventArgs)
+    Private Sub txtProgress_DoubleClick(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles txtProgress.DoubleClick
         Dim keyFlags As Keys
         keyFlags = Control.ModifierKeys
         ' Only Ctrl+Shift with no other modifier toggles these fields. Both fields follow the
@@ -409,7 +409,7 @@ FIN_:
         txtCS2x1.Text = Hex(r8c.GetCS(Val("&H" + txtCS0x1.Text + "&"), Val("&H" + txtCS1x1.Text + "&")))
 
     End Sub
-    Private Sub btnFlashX1_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub btnFlashX1_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles btnFlashX1.Click
         Dim i As Integer
         Dim intMODEL As Integer
         Dim activeProgressBar As ProgressBar
@@ -500,7 +500,7 @@ FIN_:
 
     End Sub
 
-    Private Sub btnRxTest_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub btnRxTest_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles btnRxTest.Click, btnRxTestSTJR.Click, btnRxTestSTJRT.Click, btnTxRxTest.Click, btnTxRxTestSTJRT.Click, btnTxTestSTJRT.Click, btnTxTest.Click
 
         ' The sender's Name is read through late binding, which works only while Option Strict
         ' stays Off.
@@ -638,7 +638,7 @@ ERR_:
     End Function
 
 
-    Private Sub btnStopTest_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub btnStopTest_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles btnStopTest.Click
         Call StopDataTest()
     End Sub
 

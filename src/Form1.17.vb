@@ -1,7 +1,7 @@
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
-    Private Sub Timer3_Tick(sender As Object, e As EventArgs)
+    Private Sub Timer3_Tick(sender As Object, e As EventArgs) Handles Timer3.Tick
         Dim a As Integer
         Dim TxLength As Integer
 
@@ -171,7 +171,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub Timer4_Tick(sender As Object, e As EventArgs)
+    Private Sub Timer4_Tick(sender As Object, e As EventArgs) Handles Timer4.Tick
         Dim wk As String
         Dim wkA As String
         Dim wkB As Byte

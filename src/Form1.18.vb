@@ -12,8 +12,12 @@ Partial Public Class Form1
 	''' bytes into a 16-bit value.
 	''' </summary>
 	Private Const SOUND_NUMBER As Integer = 256
+	Private Const SOUND_MAX_NUMBER As Integer = 200
+	Private Const SOUND_MAX_SIZE As Integer = &H1000000
 	
 	Dim SoundWriteData() As Byte
+	Dim SoundReadData(16777215) As Byte
+	Dim SoundReadState(SOUND_STATE_BIT - 1) As Byte
 	Dim SoundFileState(,) As Byte
 	''' <summary>
 	''' Each row holds one 24-byte state record, and the row index is the set number minus one.
@@ -21,6 +25,8 @@ Partial Public Class Form1
 	Dim SoundUnitState(,) As Byte
 	Dim SoundSetSum As Long
 	Dim SoundSetSize As Integer
+	Dim SoundStateSum As Long
+	Dim SoundStateSize As Integer
 	Dim SoundSetNumber As Short
 	Dim SoundSetCode As Long
 	Dim SoundSectionFlg As Boolean
@@ -30,6 +36,7 @@ Partial Public Class Form1
 	Dim SoundNumber As Integer
 	Dim SoundAllSize As Integer
 	Dim SoundFlashSize As Integer
+	Dim intErrCode As Integer
 	
 	Dim OutBuffStr As String
 	Dim OutBuff1() As Byte
@@ -38,10 +45,216 @@ Partial Public Class Form1
 	Friend WithEvents cmbBaud As System.Windows.Forms.ComboBox
 	Friend WithEvents TabControl1 As System.Windows.Forms.TabControl
 	Friend WithEvents txtSoundCodeRead As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound001 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound002 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound003 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound004 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound005 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound006 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound007 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound008 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound009 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound010 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound011 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound012 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound013 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound014 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound015 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound016 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound017 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound018 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound019 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound020 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound021 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound022 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound023 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound024 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound025 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound026 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound027 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound028 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound029 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound030 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound031 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound032 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound033 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound034 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound035 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound036 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound037 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound038 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound039 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound040 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound041 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound042 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound043 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound044 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound045 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound046 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound047 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound048 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound049 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound050 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound051 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound052 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound053 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound054 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound055 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound056 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound057 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound058 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound059 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound060 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound061 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound062 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound063 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound064 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound065 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound066 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound067 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound068 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound069 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound070 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound071 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound072 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound073 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound074 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound075 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound076 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound077 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound078 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound079 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound080 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound081 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound082 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound083 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound084 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound085 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound086 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound087 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound088 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound089 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound090 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound091 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound092 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound093 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound094 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound095 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound096 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound097 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound098 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound099 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound100 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound101 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound102 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound103 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound104 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound105 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound106 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound107 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound108 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound109 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound110 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound111 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound112 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound113 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound114 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound115 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound116 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound117 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound118 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound119 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound120 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound121 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound122 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound123 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound124 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound125 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound126 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound127 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound128 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound129 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound130 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound131 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound132 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound133 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound134 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound135 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound136 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound137 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound138 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound139 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound140 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound141 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound142 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound143 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound144 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound145 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound146 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound147 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound148 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound149 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound150 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound151 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound152 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound153 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound154 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound155 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound156 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound157 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound158 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound159 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound160 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound161 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound162 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound163 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound164 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound165 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound166 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound167 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound168 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound169 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound170 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound171 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound172 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound173 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound174 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound175 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound176 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound177 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound178 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound179 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound180 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound181 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound182 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound183 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound184 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound185 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound186 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound187 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound188 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound189 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound190 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound191 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound192 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound193 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound194 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound195 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound196 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound197 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound198 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound199 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSound200 As System.Windows.Forms.TextBox
+	Friend WithEvents txtSoundDummy As System.Windows.Forms.TextBox
 	Friend WithEvents txtSoundCode As System.Windows.Forms.TextBox
 	Friend WithEvents txtSoundModel As System.Windows.Forms.TextBox
 	Friend WithEvents txtSoundMax As System.Windows.Forms.TextBox
 	Friend WithEvents txtMemoryMax As System.Windows.Forms.TextBox
+	Friend WithEvents txtMemo As System.Windows.Forms.TextBox
+	Friend WithEvents txtMinus1 As System.Windows.Forms.TextBox
+	Friend WithEvents txtMinus1BT As System.Windows.Forms.TextBox
+	Friend WithEvents txtMinus3 As System.Windows.Forms.TextBox
+	Friend WithEvents txtMinus3BT As System.Windows.Forms.TextBox
 	Friend WithEvents ProgMemoryBar As System.Windows.Forms.ProgressBar
 	Friend WithEvents txtMemoryPer As System.Windows.Forms.TextBox
 	Friend WithEvents txtMemoryNow As System.Windows.Forms.TextBox

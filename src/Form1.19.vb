@@ -5,14 +5,21 @@ Imports System.Text.RegularExpressions
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
-    Dim mot2 As RX113_CPU
-    Dim r8c As R8C_CPU
+    Dim mot2 As New RX113_CPU
+    Dim r8c As New RX113_CPU
     Private TxBuff As Byte()
     Private RxBuff As Byte()
+    Private arGPS(64) As String
+    Private intTxCounter As Integer
+    Private intRxCounter As Integer
+    Private intTxRxRetryCounter As Integer
+    Private intTestMode As Integer
     Private OutBuff0 As Byte()
     Private OutBuff2 As Byte()
 
     Friend WithEvents Timer1 As System.Windows.Forms.Timer
+    Friend WithEvents Timer3 As System.Windows.Forms.Timer
+    Friend WithEvents Timer4 As System.Windows.Forms.Timer
     Friend WithEvents txtMOT113 As System.Windows.Forms.TextBox
     Friend WithEvents txtFC As System.Windows.Forms.TextBox
     Friend WithEvents btnFlashX1 As System.Windows.Forms.Button
@@ -30,6 +37,10 @@ Partial Public Class Form1
     Friend WithEvents txtMOTx1ver As System.Windows.Forms.TextBox
     Friend WithEvents txtManualCmd As System.Windows.Forms.TextBox
     Friend WithEvents txtCQohm As System.Windows.Forms.TextBox
+    Friend WithEvents txtCRC As System.Windows.Forms.TextBox
+    Friend WithEvents txtCTSRTS As System.Windows.Forms.TextBox
+    Friend WithEvents txtCTSRTS2 As System.Windows.Forms.TextBox
+    Friend WithEvents txtCert As System.Windows.Forms.TextBox
     Friend WithEvents txtLCDbmpConvert As System.Windows.Forms.TextBox
     Friend WithEvents txtMOTx1model As System.Windows.Forms.TextBox
     Friend WithEvents txtFontConvert As System.Windows.Forms.TextBox

@@ -21,7 +21,46 @@ Partial Class Form1
     Friend WithEvents Label45 As System.Windows.Forms.Label
     Friend WithEvents txtKeyboardKey As System.Windows.Forms.TextBox
     Friend WithEvents btnEMS87BNC As Button
+    Friend WithEvents btnEME80 As System.Windows.Forms.Button
+    Friend WithEvents btnEME80W As System.Windows.Forms.Button
+    Friend WithEvents btnEME83W As System.Windows.Forms.Button
+    Friend WithEvents btnEMS87B As System.Windows.Forms.Button
+    Friend WithEvents btnERW7 As System.Windows.Forms.Button
     Friend WithEvents chkIO127 As CheckBox
+    Friend WithEvents chkIO000 As System.Windows.Forms.CheckBox
+    Friend WithEvents chkIO001 As System.Windows.Forms.CheckBox
+    Friend WithEvents chkIO002 As System.Windows.Forms.CheckBox
+    Friend WithEvents chkIO003 As System.Windows.Forms.CheckBox
+    Friend WithEvents chkIO004 As System.Windows.Forms.CheckBox
+    Friend WithEvents chkIO005 As System.Windows.Forms.CheckBox
+    Friend WithEvents chkIO006 As System.Windows.Forms.CheckBox
+    Friend WithEvents chkIO007 As System.Windows.Forms.CheckBox
+    Friend WithEvents chkIO010 As System.Windows.Forms.CheckBox
+    Friend WithEvents chkIO011 As System.Windows.Forms.CheckBox
+    Friend WithEvents chkIO012 As System.Windows.Forms.CheckBox
+    Friend WithEvents chkIO013 As System.Windows.Forms.CheckBox
+    Friend WithEvents chkIO014 As System.Windows.Forms.CheckBox
+    Friend WithEvents chkIO015 As System.Windows.Forms.CheckBox
+    Friend WithEvents chkIO016 As System.Windows.Forms.CheckBox
+    Friend WithEvents chkIO017 As System.Windows.Forms.CheckBox
+    Friend WithEvents chkIO100 As System.Windows.Forms.CheckBox
+    Friend WithEvents chkIO101 As System.Windows.Forms.CheckBox
+    Friend WithEvents chkIO102 As System.Windows.Forms.CheckBox
+    Friend WithEvents chkIO103 As System.Windows.Forms.CheckBox
+    Friend WithEvents chkIO104 As System.Windows.Forms.CheckBox
+    Friend WithEvents chkIO105 As System.Windows.Forms.CheckBox
+    Friend WithEvents chkIO106 As System.Windows.Forms.CheckBox
+    Friend WithEvents chkIO107 As System.Windows.Forms.CheckBox
+    Friend WithEvents chkIO110 As System.Windows.Forms.CheckBox
+    Friend WithEvents chkIO111 As System.Windows.Forms.CheckBox
+    Friend WithEvents chkIO112 As System.Windows.Forms.CheckBox
+    Friend WithEvents chkIO113 As System.Windows.Forms.CheckBox
+    Friend WithEvents chkIO114 As System.Windows.Forms.CheckBox
+    Friend WithEvents chkIO115 As System.Windows.Forms.CheckBox
+    Friend WithEvents chkIO116 As System.Windows.Forms.CheckBox
+    Friend WithEvents chkIO117 As System.Windows.Forms.CheckBox
+    Friend WithEvents chkISRI As System.Windows.Forms.CheckBox
+    Friend WithEvents chkIgnore2442BC As System.Windows.Forms.CheckBox
     Friend WithEvents chkIO126 As CheckBox
     Friend WithEvents chkIO125 As CheckBox
     Friend WithEvents chkIO124 As CheckBox
@@ -35,6 +74,7 @@ Partial Class Form1
     Friend WithEvents cmbMOT113 As ComboBox
     Friend WithEvents btnClearHist As Button
     Friend WithEvents chk1100byte As CheckBox
+    Friend WithEvents chk1 As System.Windows.Forms.CheckBox
     Friend WithEvents chkOSinOre As CheckBox
     Friend WithEvents btnDSPwrite As Button
     Friend WithEvents txtDSP As TextBox
@@ -43,8 +83,19 @@ Partial Class Form1
     Friend WithEvents btnFileTxRxTest As Button
     Friend WithEvents txtSaveFileNameTxRxTest As TextBox
     Friend WithEvents btnSaveTimestamp As Button
+    Friend WithEvents btnSave As System.Windows.Forms.Button
+    Friend WithEvents btnStop As System.Windows.Forms.Button
+    Friend WithEvents btnStopTest As System.Windows.Forms.Button
     Friend WithEvents Label50 As Label
     Friend WithEvents TabPageSense As TabPage
+    Friend WithEvents TabPageBluetooth As System.Windows.Forms.TabPage
+    Friend WithEvents TabPageCommand As System.Windows.Forms.TabPage
+    Friend WithEvents TabPageDataTest As System.Windows.Forms.TabPage
+    Friend WithEvents TabPageFirmware As System.Windows.Forms.TabPage
+    Friend WithEvents TabPageForOre As System.Windows.Forms.TabPage
+    Friend WithEvents TabPageIO As System.Windows.Forms.TabPage
+    Friend WithEvents TabPageNote As System.Windows.Forms.TabPage
+    Friend WithEvents TabPageSound As System.Windows.Forms.TabPage
     Friend WithEvents btnSenseStart As Button
     Friend WithEvents txtRF014arib As TextBox
     Friend WithEvents chkX100berQPSK As CheckBox

@@ -465,6 +465,9 @@ Partial Public Class Form1
 				' Keeps only the middle group, dropping any namespace prefix and the ".bin"
 				' suffix.
 				strEmbeddedDSP = System.Text.RegularExpressions.Regex.Replace(resourceNames(z), "(^.*)(DigRxx...)(\.bin)", "$2")
+				' The DSP image and its boot image are read from the embedded resources.
+				Dim ms As New System.IO.MemoryStream : asm.GetManifestResourceStream(resourceNames(z)).CopyTo(ms) : binDSP = ms.ToArray()
+				ms = New System.IO.MemoryStream : asm.GetManifestResourceStream("RX113_Flash_win7.DspBoot.bin").CopyTo(ms) : bootImage = ms.ToArray()
 				Exit For
 			End If
 		Next

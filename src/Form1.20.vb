@@ -5,7 +5,12 @@ Partial Public Class Form1
 
     Friend WithEvents btnFlash As System.Windows.Forms.Button
     Friend WithEvents txtCS1 As System.Windows.Forms.TextBox
+    Friend WithEvents txtCS1x1 As System.Windows.Forms.TextBox
+    Friend WithEvents txtCS2 As System.Windows.Forms.TextBox
+    Friend WithEvents txtCS2x1 As System.Windows.Forms.TextBox
+    Friend WithEvents txtCSM As System.Windows.Forms.TextBox
     Friend WithEvents txtCS0 As System.Windows.Forms.TextBox
+    Friend WithEvents txtCS0x1 As System.Windows.Forms.TextBox
     Friend WithEvents txtMOTmodel As System.Windows.Forms.TextBox
     Friend WithEvents txtMOTver As System.Windows.Forms.TextBox
     Friend WithEvents txtManualRes As System.Windows.Forms.TextBox
@@ -15,7 +20,7 @@ Partial Public Class Form1
 
 
 #Region "RF014関連"
-    Dim cpu As RX113_CPU
+    Dim cpu As New RX113_CPU
 
     Dim cmbMOT113listUpdating As Integer               'cmbMOT113contentをプログラムからいじってる最中かどうか？その加減でソフトウエアイベントのcmbMOT113_SelectedIndexChanged内の処理を全部やるかどうか変わってくる
     Dim cmbDSPlistUpdating As Integer
@@ -483,7 +488,7 @@ Partial Public Class Form1
         End If
     End Sub
 
-    Private Sub btnTestMode_Click(sender As Object, e As EventArgs)
+    Private Sub btnTestMode_Click(sender As Object, e As EventArgs) Handles btnTestMode.Click
         ' An empty reply means no answer within the timeout in ms; the port is closed after each
         ' command.
         strRx = _serialIo.SioSendData("AL~TEST", 1000)

@@ -158,7 +158,7 @@ Partial Public Class Form1
 
     '====================================================================
 
-    Private Sub Timer2_Tick(sender As Object, e As EventArgs)
+    Private Sub Timer2_Tick(sender As Object, e As EventArgs) Handles Timer2.Tick
         If chkTest.Checked Then
             ' In test mode only "AL" is sent and the reply is not shown.
             strRx = _serialIo.SioSendData("AL", 50)
@@ -250,7 +250,7 @@ Partial Public Class Form1
     ''' <summary>
     ''' Runs the pairing sequence; a click while pairing or paired cancels instead.
     ''' </summary>
-    Private Sub btnBTpairing_Click(sender As Object, e As EventArgs)
+    Private Sub btnBTpairing_Click(sender As Object, e As EventArgs) Handles btnBTpairing.Click
         If btnBTpairing.Text = "配対(ペアリング)中" OrElse btnBTpairing.Text = "配対(ペアリング)成功" Then
             Timer2.Enabled = False
             BTheadsetStatusReset()
@@ -351,7 +351,7 @@ btnBTpairingERR:
 
 
     '----------------------------------------------------------------------
-    Private Sub btnBTcb_Click(sender As Object, e As EventArgs)
+    Private Sub btnBTcb_Click(sender As Object, e As EventArgs) Handles btnBTcb.Click
         EnableOrDisableButton(False)
 
         ' Save Timer2's state and stop polling so its AL~BTHS commands don't interleave with this
@@ -395,7 +395,7 @@ btnBTcbEND:
     End Sub
 
     '---------------------------------------
-    Private Sub btnBTvox_Click(sender As Object, e As EventArgs)
+    Private Sub btnBTvox_Click(sender As Object, e As EventArgs) Handles btnBTvox.Click
         EnableOrDisableButton(False)
 
         Dim wTimer2Enabled As Boolean
@@ -470,7 +470,7 @@ btnBTvoxEND:
     End Sub
 
     '---------------------------------------
-    Private Sub btnReadVoxThresh_Click(sender As Object, e As EventArgs)
+    Private Sub btnReadVoxThresh_Click(sender As Object, e As EventArgs) Handles btnReadVoxThresh.Click
         EnableOrDisableButton(False)
 
         Dim wTimer2Enabled As Boolean
@@ -502,7 +502,7 @@ btnReadVoxThreshEND:
     End Sub
 
     '---------------------------------------
-    Private Sub btnWriteVoxThresh_Click(sender As Object, e As EventArgs)
+    Private Sub btnWriteVoxThresh_Click(sender As Object, e As EventArgs) Handles btnWriteVoxThresh.Click
         EnableOrDisableButton(False)
 
         Dim wTimer2Enabled As Boolean
@@ -532,7 +532,7 @@ btnWriteVoxThreshEND:
         EnableOrDisableButton(True)
     End Sub
 
-    Private Sub btnHSbtClear_Click(sender As Object, e As EventArgs)
+    Private Sub btnHSbtClear_Click(sender As Object, e As EventArgs) Handles btnHSbtClear.Click
         Dim ii As Integer
         Dim wTimer2Enabled As Boolean
 
@@ -593,7 +593,7 @@ BTclear10:
     End Sub
 
     '----------------------------------------------------------------------
-    Private Sub btnBtVoice_Click(sender As Object, e As EventArgs)
+    Private Sub btnBtVoice_Click(sender As Object, e As EventArgs) Handles btnBtVoice.Click
         Dim bank As Double
 
         If chkVoice.Checked Then
@@ -616,7 +616,7 @@ BTclear10:
         txtBtVoiceNumber.Focus()
     End Sub
 
-    Private Sub txtBtVoiceNumber_KeyDown(sender As Object, e As KeyEventArgs)
+    Private Sub txtBtVoiceNumber_KeyDown(sender As Object, e As KeyEventArgs) Handles txtBtVoiceNumber.KeyDown
         Dim bank As Double
 
         If e.KeyCode = Keys.Enter Then
@@ -655,7 +655,7 @@ BTclear10:
         txtBTserial.Focus()
     End Sub
 
-    Private Sub btnBTserialSave_Click(sender As Object, e As EventArgs)
+    Private Sub btnBTserialSave_Click(sender As Object, e As EventArgs) Handles btnBTserialSave.Click
         Dim ii As Integer
 
         ' The CSV file is written in Shift-JIS.
@@ -830,7 +830,7 @@ saveEND:
         txtBTserial.Focus()
     End Sub
 
-    Private Sub btnBTportReset_Click(sender As Object, e As EventArgs)
+    Private Sub btnBTportReset_Click(sender As Object, e As EventArgs) Handles btnBTportReset.Click
         EnableOrDisableButton(False)
 
         Dim wTimer2Enabled As Boolean

@@ -4,21 +4,55 @@ Partial Public Class Form1
     Friend WithEvents chkEcho As System.Windows.Forms.CheckBox
     Friend WithEvents chkCrLf As System.Windows.Forms.CheckBox
     Friend WithEvents chkNoCr As System.Windows.Forms.CheckBox
+    Friend WithEvents chkNonStop As System.Windows.Forms.CheckBox
     Friend WithEvents chkTailOnly As System.Windows.Forms.CheckBox
+    Friend WithEvents chkTimeout As System.Windows.Forms.CheckBox
     Friend WithEvents btnBTstart As System.Windows.Forms.Button
+    Friend WithEvents btnBK2write As System.Windows.Forms.Button
+    Friend WithEvents btnBKwrite As System.Windows.Forms.Button
     Friend WithEvents Timer2 As System.Windows.Forms.Timer
     Friend WithEvents btnBTpairing As System.Windows.Forms.Button
     Friend WithEvents btnBTvox As System.Windows.Forms.Button
     Friend WithEvents btnBTcb As System.Windows.Forms.Button
     Friend WithEvents btnWriteVoxThresh As System.Windows.Forms.Button
     Friend WithEvents btnReadVoxThresh As System.Windows.Forms.Button
+    Friend WithEvents btnRxTest As System.Windows.Forms.Button
+    Friend WithEvents btnRxTestSTJR As System.Windows.Forms.Button
+    Friend WithEvents btnRxTestSTJRT As System.Windows.Forms.Button
     Friend WithEvents btnBtVoice As System.Windows.Forms.Button
     Friend WithEvents btnBTserialSave As System.Windows.Forms.Button
     Friend WithEvents txtBTserial As System.Windows.Forms.TextBox
+    Friend WithEvents txtBTreply As System.Windows.Forms.TextBox
+    Friend WithEvents txtBTserialSaveFile As System.Windows.Forms.TextBox
+    Friend WithEvents txtBtVoiceNumber As System.Windows.Forms.TextBox
+    Friend WithEvents txtByte As System.Windows.Forms.TextBox
     Friend WithEvents btnBTserialSaveFile As System.Windows.Forms.Button
     Friend WithEvents btnBTportReset As System.Windows.Forms.Button
     Friend WithEvents cmbBTchan As System.Windows.Forms.ComboBox
     Friend WithEvents chkTest As System.Windows.Forms.CheckBox
+    Friend WithEvents chkTest1KHZ As System.Windows.Forms.CheckBox
+    Friend WithEvents chkTestAcprH As System.Windows.Forms.CheckBox
+    Friend WithEvents chkTestAcprL As System.Windows.Forms.CheckBox
+    Friend WithEvents chkTestAcprM As System.Windows.Forms.CheckBox
+    Friend WithEvents chkTestAgc As System.Windows.Forms.CheckBox
+    Friend WithEvents chkTestDev As System.Windows.Forms.CheckBox
+    Friend WithEvents chkTestDev2 As System.Windows.Forms.CheckBox
+    Friend WithEvents chkTestDevBT As System.Windows.Forms.CheckBox
+    Friend WithEvents chkTestFreq As System.Windows.Forms.CheckBox
+    Friend WithEvents chkTestFreq2 As System.Windows.Forms.CheckBox
+    Friend WithEvents chkTestFskError As System.Windows.Forms.CheckBox
+    Friend WithEvents chkTestFskErrorBT As System.Windows.Forms.CheckBox
+    Friend WithEvents chkTestHarmH As System.Windows.Forms.CheckBox
+    Friend WithEvents chkTestHarmL As System.Windows.Forms.CheckBox
+    Friend WithEvents chkTestHarmM As System.Windows.Forms.CheckBox
+    Friend WithEvents chkTestObw As System.Windows.Forms.CheckBox
+    Friend WithEvents chkTestPowH As System.Windows.Forms.CheckBox
+    Friend WithEvents chkTestPowL As System.Windows.Forms.CheckBox
+    Friend WithEvents chkTestPowM As System.Windows.Forms.CheckBox
+    Friend WithEvents chkTestSmt As System.Windows.Forms.CheckBox
+    Friend WithEvents chkTestSmt2 As System.Windows.Forms.CheckBox
+    Friend WithEvents chkTestSql As System.Windows.Forms.CheckBox
+    Friend WithEvents chkTestTemp As System.Windows.Forms.CheckBox
     Friend WithEvents txtDebug As System.Windows.Forms.TextBox
     Friend WithEvents listPairing As System.Windows.Forms.ListBox
     Friend WithEvents txtComment As System.Windows.Forms.TextBox
@@ -26,8 +60,14 @@ Partial Public Class Form1
     Friend WithEvents chkEMS87 As System.Windows.Forms.CheckBox
     Friend WithEvents chkNoAG As System.Windows.Forms.CheckBox
 
-    Public sio4 As serial_io
+    Public sio2 As New serial_io
+    Public sio3 As New serial_io
+    Public sio4 As New serial_io
     Dim strModel As String
+    Dim strHSmodel As String
+    Dim HScolor As Color = Color.LightSkyBlue
+    Dim strPSW(100) As String
+    Dim strBTfileHeading As String = "name,version,serial,address,date"
 
     Dim strEMS87PSkeyCharge As String
     Dim strEMS87PSkeyGain As String
@@ -127,7 +167,7 @@ ERR:
         EnableOrDisableButton(True)
     End Sub
 
-    Private Sub chkTest_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub chkTest_CheckedChanged(sender As Object, e As EventArgs) Handles chkTest.CheckedChanged
         If chkTest.Checked Then
             Timer2.Enabled = True
         Else
@@ -148,7 +188,7 @@ ERR:
 
     End Sub
 
-    Private Sub btnHSpairingMode_Click(sender As Object, e As EventArgs)
+    Private Sub btnHSpairingMode_Click(sender As Object, e As EventArgs) Handles btnHSpairingMode.Click
 
         ' An empty reply within 2000 ms is the only error detected. The headset port is closed
         ' afterwards either way.
@@ -280,7 +320,7 @@ ERR:
         _serialIo.SioClose()
         SetControl(True)
     End Sub
-    Private Sub btnReadHFname_Click(sender As Object, e As EventArgs)
+    Private Sub btnReadHFname_Click(sender As Object, e As EventArgs) Handles btnReadHFname.Click
         txtHFname.Text = ReadHFname()
         ' ReadHFname returns an empty string when the read fails, so an empty result is reported
         ' as a failure.
@@ -312,7 +352,7 @@ ERR:
         sio4.SioClose()
     End Function
 
-    Private Sub btnWriteHFname_Click(sender As Object, e As EventArgs)
+    Private Sub btnWriteHFname_Click(sender As Object, e As EventArgs) Handles btnWriteHFname.Click
         ' The name is cut to 31 characters before it is written.
         If (WriteHFname(Mid(txtHFname.Text, 1, 31)) <> 0) Then
             MsgBox("ERR")
@@ -640,15 +680,15 @@ EXITPOINT:
 
     End Sub
 
-    Private Sub btnEME80_Click(sender As Object, e As EventArgs)
+    Private Sub btnEME80_Click(sender As Object, e As EventArgs) Handles btnEME80.Click
         WriteHFmodel("EME80")
     End Sub
 
-    Private Sub btnEME80W_Click(sender As Object, e As EventArgs)
+    Private Sub btnEME80W_Click(sender As Object, e As EventArgs) Handles btnEME80W.Click
         WriteHFmodel("EME80W")
     End Sub
 
-    Private Sub btnEMS87W_Click(sender As Object, e As EventArgs)
+    Private Sub btnEMS87W_Click(sender As Object, e As EventArgs) Handles btnEMS87W.Click
         WriteHFmodel("EMS87W")
     End Sub
 
@@ -664,7 +704,7 @@ EXITPOINT:
         WriteHFmodel("EMS87BNC")
     End Sub
 
-    Private Sub btnEMS87B_Click(sender As Object, e As EventArgs)
+    Private Sub btnEMS87B_Click(sender As Object, e As EventArgs) Handles btnEMS87B.Click
         ' Only exactly Ctrl+Shift toggles the command display instead of writing. Adding Alt or
         ' any other modifier performs the normal write.
         If Control.ModifierKeys = (Keys.Control Or Keys.Shift) Then

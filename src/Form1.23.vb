@@ -143,7 +143,7 @@ ErrPSR:
 
     End Sub
 
-    Private Sub TabControl1_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub TabControl1_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles TabControl1.DoubleClick
 
         ' A Ctrl+Shift double-click rebuilds the tabs in a fixed order with TabPageForOre last,
         ' then opens the Bluetooth tab.
@@ -181,7 +181,7 @@ ErrPSR:
     End Sub
 
 
-    Private Sub txtComment_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub txtComment_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtComment.TextChanged
         ' Removing before adding moves TabPageForOre to the end without adding it twice.
         TabControl1.TabPages.Remove(TabPageForOre)
         TabControl1.TabPages.Add(TabPageForOre)
@@ -249,7 +249,7 @@ NoErrRestart:
 
     End Sub
 
-    Private Sub btn0822cvc_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn0822cvc.Click
+    Private Sub btn0822cvc_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CvcButton.Click
 
         EnableOrDisableButton(False)
 
@@ -304,7 +304,7 @@ Err08220:
     End Sub
 
 
-    Private Sub lblHScommPort_DoubleClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub lblHScommPort_DoubleClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lblHScommPort.DoubleClick
 
         ' Enables chkEMS87, which, with chkNoAG clear, brings in the BTHFUART switching around
         ' sio4 use.
@@ -890,7 +890,7 @@ NoErr:
     End Sub
 
 
-    Private Sub btnERW7_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnERW7_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnERW7.Click
 
         chkEcho.Checked = True
         chkNoCr.Checked = False
@@ -1074,7 +1074,7 @@ NoErrFEX:
 
     End Sub
 
-    Private Sub btnGotoAging_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnGotoAging_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnGotoAging.Click
 
         strRx = _serialIo.SioSendData("AL~TESTAGING", 1000)
         ' Any non-empty reply counts as success, not only OK.

@@ -8,6 +8,11 @@ Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
     Friend WithEvents txtProgress As TextBox
+    Friend WithEvents txtPassBorder As System.Windows.Forms.TextBox
+    Friend WithEvents txtPlus1 As System.Windows.Forms.TextBox
+    Friend WithEvents txtPlus1BT As System.Windows.Forms.TextBox
+    Friend WithEvents txtPlus3 As System.Windows.Forms.TextBox
+    Friend WithEvents txtPlus3BT As System.Windows.Forms.TextBox
     Friend WithEvents chkAutoSave As CheckBox
     Friend WithEvents btnAllWrite As Button
     Friend WithEvents chkDisableMacAddressCheck As CheckBox
@@ -17,7 +22,7 @@ Partial Public Class Form1
     Friend WithEvents txtIO As TextBox
 
     '環境や機種用の変数
-    Private mot24base As RX113_CPU 'class。最初にロードしたOSが入る
+    Private mot24base As New RX113_CPU 'class。最初にロードしたOSが入る
 
     Dim _registers2571() As String
     Dim _registers2485() As String
@@ -28,7 +33,7 @@ Partial Public Class Form1
 #End Region
 #End Region
 
-    Private Sub btnGotoAndStartAging_Click(sender As Object, e As EventArgs)
+    Private Sub btnGotoAndStartAging_Click(sender As Object, e As EventArgs) Handles btnGotoAndStartAging.Click
         Dim str As String
         str = _serialIo.SioSendData("AL~TESTAGINGRUN", 1000)
         If (str = "OK") Then
@@ -53,7 +58,7 @@ Partial Public Class Form1
         End If
     End Sub
 
-    Private Sub grpModel_Enter(sender As Object, e As EventArgs)
+    Private Sub grpModel_Enter(sender As Object, e As EventArgs) Handles grpModel.Enter
         If (Control.ModifierKeys = (Keys.Shift + Keys.Control)) Then
             grpModel.Visible = False
         End If
@@ -67,7 +72,7 @@ Partial Public Class Form1
         End If
     End Sub
 
-    Private Sub chkNoAG_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub chkNoAG_CheckedChanged(sender As Object, e As EventArgs) Handles chkNoAG.CheckedChanged
         If chkNoAG.Checked = True Then
             chkEMS87.Visible = False
         Else
@@ -625,7 +630,7 @@ success:
         ' Only the top 64 KiB, 0xFF0000 to 0xFFFFFF, is compared. The first differing address
         ' returns 4 at once.
         For i = &HFF0000 To &HFFFFFF
-            If cpu.mot(i) <> mot24base.mot(i) Then
+            If cpu.ROM(i) <> mot24base.ROM(i) Then
                 If (drawMsgBox = 1) Then
                     MessageBox.Show("OSにちゃう部分あり(0x" & Hex(i) & ")", "警告" _
                        , MessageBoxButtons.OK, MessageBoxIcon.Error)

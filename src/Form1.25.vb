@@ -8,19 +8,58 @@ Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
     Friend WithEvents pbar As System.Windows.Forms.ProgressBar
+    Friend WithEvents pbar2 As System.Windows.Forms.ProgressBar
+    Friend WithEvents pbar3 As System.Windows.Forms.ProgressBar
     Friend WithEvents TabPageAdjTest As System.Windows.Forms.TabPage
     Friend WithEvents txtTestFreqWFM As System.Windows.Forms.TextBox
+    Friend WithEvents txtTest1KHZ As System.Windows.Forms.TextBox
+    Friend WithEvents txtTestAcprH As System.Windows.Forms.TextBox
+    Friend WithEvents txtTestAcprL As System.Windows.Forms.TextBox
+    Friend WithEvents txtTestAcprM As System.Windows.Forms.TextBox
+    Friend WithEvents txtTestAgc As System.Windows.Forms.TextBox
+    Friend WithEvents txtTestDev As System.Windows.Forms.TextBox
+    Friend WithEvents txtTestDev2 As System.Windows.Forms.TextBox
+    Friend WithEvents txtTestDevBT As System.Windows.Forms.TextBox
+    Friend WithEvents txtTestFreq As System.Windows.Forms.TextBox
+    Friend WithEvents txtTestFreq2 As System.Windows.Forms.TextBox
+    Friend WithEvents txtTestFskError As System.Windows.Forms.TextBox
+    Friend WithEvents txtTestFskErrorBT As System.Windows.Forms.TextBox
+    Friend WithEvents txtTestHarmH As System.Windows.Forms.TextBox
+    Friend WithEvents txtTestHarmL As System.Windows.Forms.TextBox
+    Friend WithEvents txtTestHarmM As System.Windows.Forms.TextBox
+    Friend WithEvents txtTestObw As System.Windows.Forms.TextBox
+    Friend WithEvents txtTestPowH As System.Windows.Forms.TextBox
+    Friend WithEvents txtTestPowL As System.Windows.Forms.TextBox
+    Friend WithEvents txtTestPowM As System.Windows.Forms.TextBox
+    Friend WithEvents txtTestRx As System.Windows.Forms.TextBox
+    Friend WithEvents txtTestSmt As System.Windows.Forms.TextBox
+    Friend WithEvents txtTestSmt2 As System.Windows.Forms.TextBox
+    Friend WithEvents txtTestSql As System.Windows.Forms.TextBox
+    Friend WithEvents txtTestStatus As System.Windows.Forms.TextBox
+    Friend WithEvents txtTimeout As System.Windows.Forms.TextBox
     Friend WithEvents txtHFnameM62W As System.Windows.Forms.TextBox
     Friend WithEvents chkSkipDSPverCheck As System.Windows.Forms.CheckBox
     Friend WithEvents rdoRewrite87wnc As System.Windows.Forms.RadioButton
+    Friend WithEvents rdoRetry1 As System.Windows.Forms.RadioButton
+    Friend WithEvents rdoRetry2 As System.Windows.Forms.RadioButton
 
     Private bootImage As Byte()
     Private binDSP As Byte()
     Public intDoEchoCheck As Integer
     Dim intX100testItemNumber As Integer
+    Dim X100testItems() As String
+    Dim strFactTestSaveItemHeading As String = "Temperature,Frequency,Tx_PowerH,Tx_PowerM,Tx_PowerL,Deviation,Squelch,SINAD,SINAD2,ChannelSpace,BER,AGC,Distortion1KHZ,OwBw,ACPHigh,ACPMid,ACPLow,SpuriousHigh,SpuriousMid,SpuriousLow,FskError,data00,data01,data10,data11,Freq2,BER26V,Deviation2,BERbt,Batt,Current,DeviationBT,FskErrorBT,P3BT,P1BT,M1BT,M3BT,"
+    Dim strFactTestSaveItemHeadingX100 As String = "AdjFreqBand1,AdjFreqBand2,AdjFreqBand3,AdjFreqBand4,wfmSense,wfmSmeter,fmSenseBand1,fmSenseBand2,fmSenseBand3,fmSenseBand4,nfmSenseBand1,nfmSenseBand2,nfmSenseBand3,nfmSenseBand4,fmDist,fmSN,extAF,ctcss,dcs,amSenseBand1,amSenseBand2,amSenseBand3,amSenseBand4,berT98band1,berT98band2,berT98band3,berT98band4,berT98free,berQPSKband1,berQPSKband2,berQPSKband3,berQPSKband4,berQPSKfree,sqlMode0,sqlMode1,sqlMode2,sqlMode3,sqlMode4,sqlMode5,sqlMode6,sqlMode7,sqlMode8,sqlMode9,smtMode0,smtMode1,smtMode2,smtMode3,smtMode4,smtMode5,smtMode6,smtMode7,smtMode8,smtMode9,att,attOn,fcount,clockShift,clockShiftOn,"
     Dim StartTime As Date
     Dim chkX100test() As CheckBox
     Dim txtX100test() As TextBox
+    Dim chkSenseMeasure(2, 11) As CheckBox
+    Dim chkAdjX100sql(1, 3, 1), chkAdjX100smt(1, 3, 1) As CheckBox
+    Dim chkAdjX100new(9, 3) As CheckBox
+    Dim txtSenseMeasureStart(,), txtSenseMeasureStop(,), txtSenseMeasureStep(,) As TextBox
+    Dim txtSound() As TextBox
+    Dim rdoCmdBank() As RadioButton
+    Dim intDisableCmdBankChange As Integer = 1
     Private Sub btnDSPwrite_Click(sender As Object, e As EventArgs) Handles btnDSPwrite.Click
         'Press Enter Boot key
         Dim strRx As String
@@ -448,7 +487,7 @@ EXIT1:
 
     End Sub
 
-    Private Sub TabControl1_SelectedIndexChanged(sender As Object, e As EventArgs)
+    Private Sub TabControl1_SelectedIndexChanged(sender As Object, e As EventArgs) Handles TabControl1.SelectedIndexChanged
         ' Tab indexes 9 and 2 share one progress box, which is moved onto whichever of the two
         ' pages is shown.
         If TabControl1.SelectedIndex = 9 Then                                    'X100adjust

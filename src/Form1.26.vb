@@ -19,6 +19,12 @@ Partial Public Class Form1
     ''' </summary>
     Dim strDJX100eepromAccess1Xor As String     'BL11とBL14によるXOR結果
     Dim strDJX100eepromAccess2Xor As String     'BL11とBL13によるXOR結果
+    Dim strWhitening As String
+    Dim arBinString() As String = {"0000", "0001", "0010", "0011", "0100", "0101", "0110", "0111", "1000", "1001", "1010", "1011", "1100", "1101", "1110", "1111"}
+
+    Dim strEEPROM(1023) As String
+    Dim strBK As String
+    Dim strBK2 As String
 
     'チェックボックスコントロール配列の変数　宣言
     Dim chkBlock() As CheckBox
@@ -420,12 +426,14 @@ EndLabel:
     Private components As System.ComponentModel.IContainer
 
     Friend WithEvents txtFlash As System.Windows.Forms.TextBox
+    Friend WithEvents txtFlashX1 As System.Windows.Forms.TextBox
     Friend WithEvents cmbBaudFlash As System.Windows.Forms.ComboBox
     Friend WithEvents rdoManual As System.Windows.Forms.RadioButton
     Friend WithEvents rdoAuto As System.Windows.Forms.RadioButton
     Friend WithEvents chkOS As System.Windows.Forms.CheckBox
     Friend WithEvents chkSkipFont As System.Windows.Forms.CheckBox
     Friend WithEvents chkSkipModel As System.Windows.Forms.CheckBox
+    Friend WithEvents chkSkipModelX1 As System.Windows.Forms.CheckBox
     Friend WithEvents txtSMS As System.Windows.Forms.TextBox
     Friend WithEvents lblUpdateTime As System.Windows.Forms.Label
     Friend WithEvents lblUpdateProgress As System.Windows.Forms.Label

@@ -51,9 +51,12 @@ Partial Public Class Form1
     Friend WithEvents chkAlertBeepAfterFactTest As System.Windows.Forms.CheckBox
     Friend WithEvents chkDoOScheck As System.Windows.Forms.CheckBox
     Friend WithEvents lblTestFreqWFM As System.Windows.Forms.Label
+    Friend WithEvents lblTxRxTest As System.Windows.Forms.Label
     Friend WithEvents btnClearHFnameM62W As System.Windows.Forms.Button
     Friend WithEvents btnReadHFnameM62W As System.Windows.Forms.Button
+    Friend WithEvents btnReadHFname As System.Windows.Forms.Button
     Friend WithEvents btnWriteHFnameM62W As System.Windows.Forms.Button
+    Friend WithEvents btnWriteHFname As System.Windows.Forms.Button
     Friend WithEvents chkSkipCPUverCheck As System.Windows.Forms.CheckBox
     Friend WithEvents btnCPUandDSPupdate As System.Windows.Forms.Button
     Friend WithEvents grpVersionRead As System.Windows.Forms.GroupBox

@@ -10,6 +10,7 @@ Partial Class Form1
     Friend WithEvents Label798 As System.Windows.Forms.Label
     Friend WithEvents txtSGlvQPSK As System.Windows.Forms.TextBox
     Friend WithEvents txtSenseNowFreq As System.Windows.Forms.TextBox
+    Friend WithEvents txtSer As System.Windows.Forms.TextBox
     Friend WithEvents btnlSaveFileSelect As System.Windows.Forms.Button
     Friend WithEvents txtSaveFileName As System.Windows.Forms.TextBox
     Friend WithEvents Label800 As System.Windows.Forms.Label

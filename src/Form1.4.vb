@@ -6,6 +6,10 @@ Imports Keysight.Visa
 Imports System.Threading.Timer
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
+
+    Dim arNarrowPosition() As Integer = {20, 42, 64, 86, 108, 130, 152, 174, 196, 218, 240, 262, 284, 306, 328, 350, 372, 394, 416, 438, 460}
+    Dim arTestPosition() As Integer = {20, 42, 64, 86, 108, 130, 152, 174, 196, 218, 240, 262, 284}
+
     ''' <summary>
     ''' Shows only the adjustment and test controls for the selected model, sets the captions that
     ''' differ between models, and lays out the check boxes and result fields. For STJR and GSCR

@@ -4,6 +4,8 @@ Partial Class Form1
     Friend WithEvents txtRadioVol As System.Windows.Forms.TextBox
     Friend WithEvents Label71 As System.Windows.Forms.Label
     Friend WithEvents txtVCOvol As System.Windows.Forms.TextBox
+    Friend WithEvents txtVer As System.Windows.Forms.TextBox
+    Friend WithEvents txtVoxThresh As System.Windows.Forms.TextBox
     Friend WithEvents Label79 As System.Windows.Forms.Label
     Friend WithEvents txtSGlvFSK As System.Windows.Forms.TextBox
     Friend WithEvents Label74 As System.Windows.Forms.Label
@@ -15,11 +17,32 @@ Partial Class Form1
     Friend WithEvents txtSINADmin As System.Windows.Forms.TextBox
     Friend WithEvents Label80 As System.Windows.Forms.Label
     Friend WithEvents txtFileNameTest As System.Windows.Forms.Button
+    Friend WithEvents txtFile1 As System.Windows.Forms.TextBox
+    Friend WithEvents txtFile2 As System.Windows.Forms.TextBox
     Friend WithEvents btnSenseAbort As System.Windows.Forms.Button
     Friend WithEvents chkDisableFinishBeep As System.Windows.Forms.CheckBox
     Friend WithEvents Label81 As System.Windows.Forms.Label
     Friend WithEvents txtAMvol As System.Windows.Forms.TextBox
     Friend WithEvents chkAdjX100sqlAM101 As System.Windows.Forms.CheckBox
+    Friend WithEvents chkAdjAGCstart As System.Windows.Forms.CheckBox
+    Friend WithEvents chkAdjAGCstop As System.Windows.Forms.CheckBox
+    Friend WithEvents chkAdjAndTest As System.Windows.Forms.CheckBox
+    Friend WithEvents chkAdjCS As System.Windows.Forms.CheckBox
+    Friend WithEvents chkAdjCSopp As System.Windows.Forms.CheckBox
+    Friend WithEvents chkAdjDev As System.Windows.Forms.CheckBox
+    Friend WithEvents chkAdjDev2 As System.Windows.Forms.CheckBox
+    Friend WithEvents chkAdjDevBT As System.Windows.Forms.CheckBox
+    Friend WithEvents chkAdjPowH As System.Windows.Forms.CheckBox
+    Friend WithEvents chkAdjPowL As System.Windows.Forms.CheckBox
+    Friend WithEvents chkAdjPowM As System.Windows.Forms.CheckBox
+    Friend WithEvents chkAdjSens As System.Windows.Forms.CheckBox
+    Friend WithEvents chkAdjSmt1 As System.Windows.Forms.CheckBox
+    Friend WithEvents chkAdjSmt21 As System.Windows.Forms.CheckBox
+    Friend WithEvents chkAdjSmt212 As System.Windows.Forms.CheckBox
+    Friend WithEvents chkAdjSmt3 As System.Windows.Forms.CheckBox
+    Friend WithEvents chkAdjSql1 As System.Windows.Forms.CheckBox
+    Friend WithEvents chkAdjSql9 As System.Windows.Forms.CheckBox
+    Friend WithEvents chkAdjVox As System.Windows.Forms.CheckBox
     Friend WithEvents chkAdjX100sqlAM132 As System.Windows.Forms.CheckBox
     Friend WithEvents chkAdjX100smtAM101 As System.Windows.Forms.CheckBox
     Friend WithEvents chkAdjX100smtAM114 As System.Windows.Forms.CheckBox
@@ -40,6 +63,7 @@ Partial Class Form1
     Friend WithEvents chkAdjX100smtFM101 As System.Windows.Forms.CheckBox
     Friend WithEvents chkAdjX100smtFM114 As System.Windows.Forms.CheckBox
     Friend WithEvents btnAdjustX100 As System.Windows.Forms.Button
+    Friend WithEvents btnAdj As System.Windows.Forms.Button
     Friend WithEvents TabPageX100adjust As System.Windows.Forms.TabPage
     Friend WithEvents GroupBox16 As System.Windows.Forms.GroupBox
     Friend WithEvents chkAdjX100sqlAM401 As System.Windows.Forms.CheckBox

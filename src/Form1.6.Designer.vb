@@ -62,15 +62,28 @@ Partial Class Form1
     Friend WithEvents txtX100berQPSKfree As System.Windows.Forms.TextBox
     Friend WithEvents txtX100berQPSKband4 As System.Windows.Forms.TextBox
     Friend WithEvents btnTestX100 As System.Windows.Forms.Button
+    Friend WithEvents btnTest As System.Windows.Forms.Button
+    Friend WithEvents btnTestCS As System.Windows.Forms.Button
+    Friend WithEvents btnTestMode As System.Windows.Forms.Button
+    Friend WithEvents btnTxRxModeCSR As System.Windows.Forms.RadioButton
+    Friend WithEvents btnTxRxModeDRARALIN As System.Windows.Forms.RadioButton
+    Friend WithEvents btnTxRxTest As System.Windows.Forms.Button
+    Friend WithEvents btnTxRxTestSTJRT As System.Windows.Forms.Button
+    Friend WithEvents btnTxTest As System.Windows.Forms.Button
+    Friend WithEvents btnTxTestSTJRT As System.Windows.Forms.Button
     Friend WithEvents btnCheckX100test As System.Windows.Forms.Button
     Friend WithEvents btnClearX100test As System.Windows.Forms.Button
     Friend WithEvents btnCopyTestResult As System.Windows.Forms.Button
+    Friend WithEvents btnCon As System.Windows.Forms.Button
     Friend WithEvents chkX100adjAndTest As System.Windows.Forms.CheckBox
     Friend WithEvents btnAllBlack2 As System.Windows.Forms.Button
+    Friend WithEvents btnAllBlack As System.Windows.Forms.Button
     Friend WithEvents txtX100attOn As System.Windows.Forms.TextBox
     Friend WithEvents btnTestHowling2 As System.Windows.Forms.Button
+    Friend WithEvents btnTestHowling As System.Windows.Forms.Button
     Friend WithEvents btnEarAnt As System.Windows.Forms.Button
     Friend WithEvents btnDisconnectRF035 As System.Windows.Forms.Button
+    Friend WithEvents btnDis As System.Windows.Forms.Button
     Friend WithEvents btnX100factAbort As System.Windows.Forms.Button
     Friend WithEvents btnDebugX100 As System.Windows.Forms.Button
     Friend WithEvents txtX100clockShiftOn As System.Windows.Forms.TextBox

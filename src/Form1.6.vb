@@ -272,7 +272,7 @@ endsub:
         Timer2.Enabled = enb
     End Sub
 
-    Private Sub cmbComm1_MouseDown(sender As Object, e As MouseEventArgs)
+    Private Sub cmbComm1_MouseDown(sender As Object, e As MouseEventArgs) Handles cmbComm1.MouseDown
         Dim c As ComboBox = sender
         Dim str As String = c.SelectedItem
         ' The port list is rebuilt on each mouse-down, and the old selection is put back when that
@@ -284,27 +284,27 @@ endsub:
         c.SelectedItem = str
     End Sub
 
-    Private Sub cmbCom_SelectedIndexChanged(sender As Object, e As EventArgs)
+    Private Sub cmbCom_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbComm1.SelectedIndexChanged
         _serialIo.SioClose()
         _serialIo.COMM = cmbComm1.SelectedItem
     End Sub
 
-    Private Sub cmbCom2_SelectedIndexChanged(sender As Object, e As EventArgs)
+    Private Sub cmbCom2_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbCom2.SelectedIndexChanged
         sio2.SioClose()
         sio2.COMM = cmbCom2.SelectedItem
     End Sub
 
-    Private Sub cmbCom3_SelectedIndexChanged(sender As Object, e As EventArgs)
+    Private Sub cmbCom3_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbCom3.SelectedIndexChanged
         sio3.SioClose()
         sio3.COMM = cmbCom3.SelectedItem
     End Sub
 
-    Private Sub cmbCommBT_SelectedIndexChanged(sender As Object, e As EventArgs)
+    Private Sub cmbCommBT_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbCommBT.SelectedIndexChanged
         sio4.SioClose()
         sio4.COMM = cmbCommBT.SelectedItem
     End Sub
 
-    Private Sub cmbbaud_SelectedIndexChanged(sender As Object, e As EventArgs)
+    Private Sub cmbbaud_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbbaud.SelectedIndexChanged
         _serialIo.BAUD_RATE = cmbBaud.SelectedItem
     End Sub
 
@@ -316,15 +316,15 @@ endsub:
         sio3.BAUD_RATE = cmbBaud3.SelectedItem
     End Sub
 
-    Private Sub chkEcho_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub chkEcho_CheckedChanged(sender As Object, e As EventArgs) Handles chkEcho.CheckedChanged
         _serialIo.ECHO = chkEcho.Checked
     End Sub
 
-    Private Sub chkTailOnly_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub chkTailOnly_CheckedChanged(sender As Object, e As EventArgs) Handles chkTailOnly.CheckedChanged
         _serialIo.TAIL_ONLY = chkTailOnly.Checked
     End Sub
 
-    Private Sub chkCrLf_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub chkCrLf_CheckedChanged(sender As Object, e As EventArgs) Handles chkCrLf.CheckedChanged
         _serialIo.CRLF = chkCrLf.Checked
     End Sub
 
@@ -389,7 +389,7 @@ endsub:
         End If
     End Sub
 
-    Private Sub rdoAuto_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub rdoAuto_CheckedChanged(sender As Object, e As EventArgs) Handles rdoAuto.CheckedChanged
         Dim i As Integer
         For i = 0 To 9
             chkBlock(i).Visible = rdoManual.Checked
@@ -398,11 +398,11 @@ endsub:
         btn384.Visible = rdoManual.Checked
         btn256.Visible = rdoManual.Checked
     End Sub
-    Private Sub rdoManual_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub rdoManual_CheckedChanged(sender As Object, e As EventArgs) Handles rdoManual.CheckedChanged
 
     End Sub
 
-    Private Sub btn512_Click(sender As Object, e As EventArgs)
+    Private Sub btn512_Click(sender As Object, e As EventArgs) Handles btn512.Click
         Dim i As Integer
 
         For i = 0 To 9
@@ -415,7 +415,7 @@ endsub:
         Next
     End Sub
 
-    Private Sub btn384_Click(sender As Object, e As EventArgs)
+    Private Sub btn384_Click(sender As Object, e As EventArgs) Handles btn384.Click
         Dim i As Integer
 
         For i = 0 To 9
@@ -426,7 +426,7 @@ endsub:
         Next
     End Sub
 
-    Private Sub btn256_Click(sender As Object, e As EventArgs)
+    Private Sub btn256_Click(sender As Object, e As EventArgs) Handles btn256.Click
         Dim i As Integer
 
         For i = 0 To 9
@@ -437,7 +437,7 @@ endsub:
         Next
     End Sub
 
-    Private Sub txtRes_GotFocus(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub txtRes_GotFocus(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtRes.GotFocus
         Dim str = txtRes.Text
         str = str.Replace(vbCr, vbCrLf)
         If str = "" Then Exit Sub
@@ -448,14 +448,14 @@ endsub:
         txtCmd0.Focus()
     End Sub
 
-    Private Sub txtRes_KeyDown(sender As Object, e As KeyEventArgs)
+    Private Sub txtRes_KeyDown(sender As Object, e As KeyEventArgs) Handles txtRes.KeyDown
         ' Enter is ignored because txtRes is not in txtCommand, so IndexOf gives -1. F1-F10 still
         ' send commands 0-9.
         If e.KeyCode = System.Windows.Forms.Keys.Return Then Exit Sub
         txtCommand_KeyDown(sender, e)
     End Sub
 
-    Private Sub chkNoCr_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub chkNoCr_CheckedChanged(sender As Object, e As EventArgs) Handles chkNoCr.CheckedChanged
         _serialIo.NO_CR = chkNoCr.Checked
     End Sub
 
@@ -613,7 +613,7 @@ endsub:
 
 #Region "RF-014"
 
-    Private Sub btnCon_Click(sender As Object, e As EventArgs)
+    Private Sub btnCon_Click(sender As Object, e As EventArgs) Handles btnCon.Click
         ' A return value of 0 is taken as success, so only Disconnect stays enabled.
         If RF014Connect() = 0 Then
             btnCon.Enabled = False
@@ -624,7 +624,7 @@ endsub:
         End If
     End Sub
 
-    Private Sub btnDis_Click(sender As Object, e As EventArgs)
+    Private Sub btnDis_Click(sender As Object, e As EventArgs) Handles btnDis.Click
         ' The test set is put in TxTest mode before the link is closed.
         RF014SetMode(RF014Mode.TxTest)
         If RF014Close() = 0 Then
@@ -636,7 +636,7 @@ endsub:
         End If
     End Sub
 
-    Private Sub btnAdj_Click(sender As Object, e As EventArgs)
+    Private Sub btnAdj_Click(sender As Object, e As EventArgs) Handles btnAdj.Click
         Dim i As Integer
         If chkAllCh.Checked = True Then
             txtRes.Text = ""

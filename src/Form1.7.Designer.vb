@@ -7,6 +7,12 @@ Partial Class Form1
     Friend WithEvents chkAutoSaveX100 As System.Windows.Forms.CheckBox
     Friend WithEvents GroupBox19 As System.Windows.Forms.GroupBox
     Friend WithEvents lblBattTestSGon As System.Windows.Forms.Label
+    Friend WithEvents lblBTbatt As System.Windows.Forms.Label
+    Friend WithEvents lblBTdansen As System.Windows.Forms.Label
+    Friend WithEvents lblBTdn As System.Windows.Forms.Label
+    Friend WithEvents lblBTpowerKey As System.Windows.Forms.Label
+    Friend WithEvents lblBTptt As System.Windows.Forms.Label
+    Friend WithEvents lblBTup As System.Windows.Forms.Label
     Friend WithEvents btnBattTestStop As System.Windows.Forms.Button
     Friend WithEvents btnBattTestT98start As System.Windows.Forms.Button
     Friend WithEvents btnBattTestFMstart As System.Windows.Forms.Button
@@ -20,6 +26,7 @@ Partial Class Form1
     Friend WithEvents btnALLCDSYNC As System.Windows.Forms.Button
     Friend WithEvents txtVPbackPorchDriver As System.Windows.Forms.TextBox
     Friend WithEvents Label105 As System.Windows.Forms.Label
+    Friend WithEvents Label1 As System.Windows.Forms.Label
     Friend WithEvents txtHPbackPorchDriver As System.Windows.Forms.TextBox
     Friend WithEvents Label104 As System.Windows.Forms.Label
     Friend WithEvents txtVPfrontPorchTop As System.Windows.Forms.TextBox
@@ -41,7 +48,9 @@ Partial Class Form1
     Friend WithEvents Label107 As System.Windows.Forms.Label
     Friend WithEvents txtSGlvDSTAR As System.Windows.Forms.TextBox
     Friend WithEvents btnSaveCheckedItemX100 As System.Windows.Forms.Button
+    Friend WithEvents btnSaveCheckedItem As System.Windows.Forms.Button
     Friend WithEvents btnReadSaveX100 As System.Windows.Forms.Button
+    Friend WithEvents btnReadSave As System.Windows.Forms.Button
     Friend WithEvents btnSaveX100 As System.Windows.Forms.Button
     Friend WithEvents lblTestElapsedTime As System.Windows.Forms.Label
     Friend WithEvents lblAutoSaveX100 As System.Windows.Forms.Label
@@ -50,14 +59,19 @@ Partial Class Form1
     Friend WithEvents chkX100attOn As System.Windows.Forms.CheckBox
     Friend WithEvents btnCheckX100testNGitem As System.Windows.Forms.Button
     Friend WithEvents chkAdjFreqBand4 As System.Windows.Forms.CheckBox
+    Friend WithEvents chkAdjFreq As System.Windows.Forms.CheckBox
+    Friend WithEvents chkAdjFreq2 As System.Windows.Forms.CheckBox
     Friend WithEvents chkAdjFreqBand3 As System.Windows.Forms.CheckBox
     Friend WithEvents chkAdjFreqBand2 As System.Windows.Forms.CheckBox
     Friend WithEvents chkAdjFreqBand1 As System.Windows.Forms.CheckBox
     Friend WithEvents btnEMS87WNC As System.Windows.Forms.Button
+    Friend WithEvents btnEMS87W As System.Windows.Forms.Button
     Friend WithEvents txtUSBvendorID As System.Windows.Forms.TextBox
     Friend WithEvents lblDetailedSINAD As System.Windows.Forms.Label
     Friend WithEvents chkDetailedSINAD As System.Windows.Forms.CheckBox
     Friend WithEvents rdoModelM62 As System.Windows.Forms.RadioButton
+    Friend WithEvents rdoModelM60 As System.Windows.Forms.RadioButton
+    Friend WithEvents rdoModelM61 As System.Windows.Forms.RadioButton
     Friend WithEvents chkSql32GetEnable As System.Windows.Forms.CheckBox
     Friend WithEvents GroupBox20 As System.Windows.Forms.GroupBox
     Friend WithEvents CheckAdjBand4Mode0 As System.Windows.Forms.CheckBox

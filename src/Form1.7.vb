@@ -3,6 +3,24 @@ Imports System.Text.RegularExpressions
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
+    Private Const SG_ADJ_BER_BASE_STJR As Double = 0
+    Private Const SG_ADJ_BER_BASE_GSCR As Double = 0
+    Private Const SG_ADJ_BER_BASE_S70 As Double = 0
+    Private Const SG_ADJ_BER_BASE_M60 As Double = 0
+    Private Const SG_ADJ_BER_BASE_M46 As Double = 0
+    Private Const SG_ADJ_AGC_START_BASE As Double = 0
+    Private Const SG_ADJ_AGC_STOP_BASE As Double = 0
+    Private Const SG_ADJ_SQL1_BASE As Double = 0
+    Private Const SG_ADJ_SQL9_BASE_S71 As Double = 0
+    Private Const SG_ADJ_SQL9_BASE_OTHER As Double = 0
+    Private Const SG_ADJ_CS_BASE_S71 As Double = 0
+    Private Const SG_ADJ_CS_BASE_OTHER As Double = 0
+    Private Const SG_ADJ_SMT1_BASE As Double = 0
+    Private Const SG_ADJ_SMT3_BASE As Double = 0
+    Private Const SG_ADJ_SMT2_1_BASE As Double = 0
+    Private Const SG_ADJ_SMT2_12_BASE As Double = 0
+    Dim SG_ADJ_BER, SG_ADJ_AGC_START, SG_ADJ_AGC_STOP, SG_ADJ_SQL1, SG_ADJ_SQL9, SG_ADJ_CS, SG_ADJ_SMT1, SG_ADJ_SMT3, SG_ADJ_SMT2_1, SG_ADJ_SMT2_12 As Double
+
     ''' <summary>
     ''' Runs the selected adjustments in a fixed order. A failing item sets AdjNgFlg and the run
     ''' goes on; an abort, a failed setup step or a failed closing command ends the run early.

@@ -2,6 +2,8 @@ Partial Class Form1
     Inherits System.Windows.Forms.Form
 
     Friend WithEvents chkAdjB2M9 As System.Windows.Forms.CheckBox
+    Friend WithEvents chkAdjBER As System.Windows.Forms.CheckBox
+    Friend WithEvents chkAdjBERbt As System.Windows.Forms.CheckBox
     Friend WithEvents chkAdjB2M8 As System.Windows.Forms.CheckBox
     Friend WithEvents chkAdjB2M7 As System.Windows.Forms.CheckBox
     Friend WithEvents chkAdjB2M6 As System.Windows.Forms.CheckBox

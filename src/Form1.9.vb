@@ -6,6 +6,24 @@ Imports System.Text.RegularExpressions
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
+    Private Const SG_TEST_BER_BASE_STJR As Double = 0
+    Private Const SG_TEST_BER_BASE_GSCR As Double = 0
+    Private Const SG_TEST_BER_BASE_S70 As Double = 0
+    Private Const SG_TEST_BER_BASE_M60 As Double = 0
+    Private Const SG_TEST_BER_BASE_M46 As Double = 0
+    Private Const SG_TEST_SMT_ON_BASE_S70 As Double = 0
+    Private Const SG_TEST_SMT_ON_BASE_M60 As Double = 0
+    Private Const SG_TEST_SMT2_ON_BASE_S70 As Double = 0
+    Private Const SG_TEST_SMT2_ON_BASE_M60 As Double = 0
+    Private Const SG_TEST_CS_BASE_DPX1 As Double = 0
+    Private Const SG_TEST_CS_BASE As Double = 0
+    Private Const SG_TEST_SQL5_BASE As Double = 0
+    Private Const SG_TEST_SMT_OFF_BASE As Double = 0
+    Private Const SG_TEST_SMT2_OFF_BASE As Double = 0
+    Private Const SG_TEST_AGC_STRONG_BASE As Double = 0
+    Private Const SG_TEST_AGC_WEAK_BASE As Double = 0
+    Dim SG_TEST_BER, SG_TEST_SMT_ON, SG_TEST_SMT2_ON, SG_TEST_CS, SG_TEST_SQL5, SG_TEST_SMT_OFF, SG_TEST_SMT2_OFF, SG_TEST_AGC_STRONG, SG_TEST_AGC_WEAK As Double
+
 #Region "メイン割り込み処理"
     ''' <summary>
     ''' Runs every selected, visible check in a fixed order against the radio on the serial link. A

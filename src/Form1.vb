@@ -8,12 +8,18 @@ Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
     Friend WithEvents cmbComm1 As System.Windows.Forms.ComboBox
+    Friend WithEvents cmbCom2 As System.Windows.Forms.ComboBox
+    Friend WithEvents cmbCom3 As System.Windows.Forms.ComboBox
+    Friend WithEvents cmbCommBT As System.Windows.Forms.ComboBox
 
 #Region " Windows フォーム デザイナで生成されたコード "
     Public DeviceId As Integer ' as this is global, set it outside of sub, so that other can see it and use it 
+    Public PcAddr As Integer
+    Public SYSAddr As String
 #End Region
 
     Private txtCommand() As TextBox
+    Private btnCommand() As Button
 
 #Region "SaveInifile"
 

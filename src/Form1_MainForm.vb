@@ -91,6 +91,18 @@ Partial Public Class Form1
         Public Attributes As Integer
     End Structure
 
+    Private Const TOKEN_ADJUST_PRIVILEGES As Integer = &H20
+    Private Const TOKEN_QUERY As Integer = &H8
+    Private Const SE_PRIVILEGE_ENABLED As Integer = &H2
+    Private Const SE_SHUTDOWN_NAME As String = "SeShutdownPrivilege"
+
+    Private Declare Function GetCurrentProcess Lib "kernel32" () As IntPtr
+    Private Declare Function OpenProcessToken Lib "advapi32" (ByVal ProcessHandle As IntPtr, ByVal DesiredAccess As Integer, ByRef TokenHandle As IntPtr) As Boolean
+    Private Declare Auto Function LookupPrivilegeValue Lib "advapi32" (ByVal lpSystemName As String, ByVal lpName As String, ByRef lpLuid As Long) As Boolean
+    Private Declare Function AdjustTokenPrivileges Lib "advapi32" (ByVal TokenHandle As IntPtr, ByVal DisableAllPrivileges As Boolean, ByRef NewState As TOKEN_PRIVILEGES, ByVal BufferLength As Integer, ByVal PreviousState As IntPtr, ByVal ReturnLength As IntPtr) As Boolean
+    Private Declare Function CloseHandle Lib "kernel32" (ByVal hObject As IntPtr) As Boolean
+    Private Declare Function ExitWindowsEx Lib "user32" (ByVal uFlags As ExitWindows, ByVal dwReason As Integer) As Boolean
+
     Public Enum TxRxTest
         Non
         Tx
@@ -105,47 +117,47 @@ Partial Public Class Form1
     End Enum
 
     ''' <summary>
-    ''' Values are implicit, from TestTemp = 0 to TestMinus3BT = 36. Inserting or reordering a
+    ''' Values are implicit, from Temperature = 0 to M3BT = 36. Inserting or reordering a
     ''' member renumbers every later slot.
     ''' </summary>
     Public Enum resultOrder As Integer
-        TestTemp
-        TestFreq
-        TestPowH
-        TestPowM
-        TestPowL
-        TestDev
-        TestSql
-        TestSmt
-        TestSmt2
-        TestCS
-        TestBER
-        TestAgc
-        Test1KHZ
-        TestObw
-        TestAcprH
-        TestAcprM
-        TestAcprL
-        TestHarmH
-        TestHarmM
-        TestHarmL
-        TestFskError
-        TestPlus3
-        TestPlus1
-        TestMinus1
-        TestMinus3
-        TestFreqRx
-        TestBER26V
-        TestDev2
-        TestBERbt
-        TestBatt
-        TestCurrent
-        TestDevBT
-        TestFskErrorBT
-        TestPlus3BT
-        TestPlus1BT
-        TestMinus1BT
-        TestMinus3BT
+        Temperature
+        Frequency
+        Tx_PowerH
+        Tx_PowerM
+        Tx_PowerL
+        Deviation
+        Squelch
+        SINAD
+        SINAD2
+        ChannelSpace
+        BER
+        AGC
+        Distortion1KHZ
+        OwBw
+        ACPHigh
+        ACPMid
+        ACPLow
+        SpuriousHigh
+        SpuriousMid
+        SpuriousLow
+        FskError
+        data00
+        data01
+        data10
+        data11
+        Freq2
+        BER26V
+        Deviation2
+        BERbt
+        Batt
+        Current
+        DeviationBT
+        FskErrorBT
+        P3BT
+        P1BT
+        M1BT
+        M3BT
     End Enum
 
     ''' <summary>

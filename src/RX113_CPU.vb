@@ -168,9 +168,9 @@ Public Class RX113_CPU
         Dim tempData As String
         Dim tempdataindex As Integer
 
-        If Form1.sio.SioSendData("AL", 100) = "OK" Then
+        If Form1._serialIo.SioSendData("AL", 100) = "OK" Then
             If Form1.txtMOTmodel.Text = "DJ-X100" Then
-                If Form1.sio.SioSendData("AL~COMM1", 500) <> "OK" Then
+                If Form1._serialIo.SioSendData("AL~COMM1", 500) <> "OK" Then
                 End If
                 System.Threading.Thread.Sleep(200)
 
@@ -184,7 +184,7 @@ Public Class RX113_CPU
                         For tempAdr = &HFFFF0000 To &HFFFFFFFF Step 1024
                             Dim sStartAdr As String = Right(Hex(tempAdr), 8)
                             Form1.txtFlash.Text = sStartAdr
-                            tempData = Form1.sio.SioSendData("AL~ROM" + sStartAdr + "L", 3000)
+                            tempData = Form1._serialIo.SioSendData("AL~ROM" + sStartAdr + "L", 3000)
                             ' 2048 hex characters make one 1024-byte page; a shorter reply aborts
                             ' before anything is erased.
                             If tempData.Length <> 2048 Then
@@ -271,14 +271,14 @@ Public Class RX113_CPU
         Dim ret As Boolean = False
 
         ' Both mode requests are always sent; either one answering "CT" counts as connected.
-        If Form1.sio.SioSendData("AL~FLASH", 500) = "CT" Then
+        If Form1._serialIo.SioSendData("AL~FLASH", 500) = "CT" Then
             ret = True
         End If
-        If Form1.sio.SioSendData("AL~FLASH2", 500) = "CT" Then
+        If Form1._serialIo.SioSendData("AL~FLASH2", 500) = "CT" Then
             ret = True
         End If
 
-        Form1.sio.SioClose()
+        Form1._serialIo.SioClose()
         Return ret
     End Function
 
@@ -292,12 +292,12 @@ Public Class RX113_CPU
         ret = False
 
         SetFlashModeEraseCommand(sBuff)
-        If Form1.sio.SioSendBinData(sBuff, rBuff, &H3FF + 8 + 1, 4, 5000) Then
+        If Form1._serialIo.SioSendBinData(sBuff, rBuff, &H3FF + 8 + 1, 4, 5000) Then
             If rBuff(0) = Asc("B") And rBuff(1) = Asc("E") And rBuff(2) = &HD And rBuff(3) = &HA Then
                 ret = True
             End If
         End If
-        Form1.sio.SioClose()
+        Form1._serialIo.SioClose()
         FlashErase = ret
     End Function
 
@@ -385,7 +385,7 @@ Public Class RX113_CPU
             If SetFlashWriteCommand(sBuff, i) Then
                 txt.Text = Hex(i)
                 Do
-                    If Not Form1.sio.SioSendBinData(sBuff, rBuff, &H3FF + 8 + 1, 4, 1000) Then
+                    If Not Form1._serialIo.SioSendBinData(sBuff, rBuff, &H3FF + 8 + 1, 4, 1000) Then
                         Exit Do
                     End If
                     If rBuff(0) = Asc("P") And rBuff(1) = Asc("G") And rBuff(2) = &HD And rBuff(3) = &HA Then
@@ -408,7 +408,7 @@ Public Class RX113_CPU
 
         Next
 alldone:
-        Form1.sio.SioClose()
+        Form1._serialIo.SioClose()
         Return success
     End Function
 
@@ -419,12 +419,12 @@ alldone:
 
         ret = False
         SetFlashModeEndCommand(sBuff)
-        If Form1.sio.SioSendBinData(sBuff, rBuff, &H3FF + 8 + 1, 4, 1000) Then
+        If Form1._serialIo.SioSendBinData(sBuff, rBuff, &H3FF + 8 + 1, 4, 1000) Then
             If rBuff(0) = Asc("E") And rBuff(1) = Asc("D") And rBuff(2) = &HD And rBuff(3) = &HA Then
                 ret = True
             End If
         End If
-        Form1.sio.SioClose()
+        Form1._serialIo.SioClose()
 
         FlashDisconnect = ret
     End Function

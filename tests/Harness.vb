@@ -1,0 +1,113 @@
+Imports System.Diagnostics
+Imports System.IO
+Imports System.Reflection
+Imports System.Threading
+Imports RX113_Flash_win7
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+' A radio stand-in (stubs/radio) on a pty pair whose near end is linked as port; with no .mot, the
+' port is there and nobody answers.
+Friend Class RadioOnPort
+    Implements IDisposable
+
+    Public Shared ReadOnly Root As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../.."))
+    Public Shared ReadOnly OldMot As String = Path.Combine(Root, "stubs/radio/firmware/X100_old.mot")
+    Public Shared ReadOnly NewMot As String = Path.Combine(Root, "src/firmware/X100.mot")
+    Public ReadOnly DumpDir As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "rt_" & Guid.NewGuid.ToString("N"))).FullName
+    Private ReadOnly lines As New List(Of String)
+    Private ReadOnly procs As New List(Of Process)
+
+    Public Sub New(port As String, Optional mot As String = Nothing, Optional dsp As String = "DigRxx101", Optional opts As String = "")
+        Dim far As String = DumpDir & "/pty"
+        Start("socat", "pty,raw,echo=0,link=" & far & " pty,raw,echo=0,link=" & port)
+        WaitFor(Function() File.Exists(port) AndAlso File.Exists(far), 5)
+        If mot Is Nothing Then Return
+        Start("mono", String.Join(" ", Path.Combine(Root, "stubs/radio/bin/Release/Radio.exe"), far, mot, dsp, "--dump", DumpDir, opts))
+        WaitFor(Function() Log.Count > 0, 10)
+    End Sub
+
+    ' What the stand-in printed: one line an exchange.
+    Public ReadOnly Property Log As List(Of String)
+        Get
+            SyncLock lines
+                Return New List(Of String)(lines)
+            End SyncLock
+        End Get
+    End Property
+
+    Private Sub Start(file As String, args As String)
+        Dim p As New Process With {.StartInfo = New ProcessStartInfo(file, args) With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True}}
+        AddHandler p.OutputDataReceived, Sub(s, e)
+                                             If e.Data IsNot Nothing Then SyncLock lines : lines.Add(e.Data) : End SyncLock
+                                         End Sub
+        p.Start()
+        p.BeginOutputReadLine()
+        procs.Add(p)
+    End Sub
+
+    Public Shared Sub WaitFor(cond As Func(Of Boolean), seconds As Integer)
+        Dim sw = Stopwatch.StartNew()
+        Do Until cond()
+            If sw.Elapsed.TotalSeconds > seconds Then Throw New TimeoutException()
+            Thread.Sleep(50)
+        Loop
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        For Each p In Enumerable.Reverse(procs)
+            Try
+                p.Kill()
+                p.WaitForExit()
+            Catch
+            End Try
+        Next
+    End Sub
+End Class
+
+' The program as its start runs it (My.MyApplication, whose main form is Form1's default instance),
+' on a thread of its own in a fresh working folder; the test reads and closes its message boxes.
+Friend Class RunningApp
+    Public ReadOnly Form As Form1
+    Public ReadOnly Folder As String
+    Private ReadOnly uiThread As Thread
+
+    Public Sub New(Optional folder As String = Nothing)
+        Me.Folder = If(folder, Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "app_" & Guid.NewGuid.ToString("N"))).FullName)
+        Environment.CurrentDirectory = Me.Folder
+        uiThread = New Thread(Sub() RX113_Flash_win7.My.MyApplication.Main(New String() {}))
+        uiThread.SetApartmentState(ApartmentState.STA)
+        uiThread.Start()
+        RadioOnPort.WaitFor(Function() Application.OpenForms.OfType(Of Form1).Any(Function(f) f.Visible AndAlso f.Text.StartsWith("DJ-X100")), 60)
+        Form = Application.OpenForms.OfType(Of Form1).First()
+    End Sub
+
+    Public Function Ui(Of T)(f As Func(Of T)) As T
+        Return CType(Form.Invoke(f), T)
+    End Function
+
+    ' Presses the update button as a user would and returns the message box that ends it.
+    Public Function Update(Optional port As String = Nothing) As String
+        Form.BeginInvoke(Sub()
+                             If port IsNot Nothing Then Form.cmbComm1.SelectedItem = port
+                             Form.btnCPUandDSPupdate.PerformClick()
+                         End Sub)
+        Return NextMessage(120)
+    End Function
+
+    Public Function NextMessage(seconds As Integer) As String
+        Dim box As Form = Nothing
+        RadioOnPort.WaitFor(Function()
+                                box = Ui(Function() Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f IsNot Form AndAlso f.Visible))
+                                Return box IsNot Nothing
+                            End Function, seconds)
+        Dim text = CStr(box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(box))
+        Form.Invoke(Sub() box.Close())
+        Return text
+    End Function
+
+    Public Sub Close()
+        Form.Invoke(Sub() Form.Close())
+        uiThread.Join(30000)
+    End Sub
+End Class
