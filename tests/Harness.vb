@@ -68,9 +68,12 @@ End Class
 ' The program as its start runs it (My.MyApplication, whose main form is Form1's default instance),
 ' on a thread of its own in a fresh working folder; the test reads and closes its message boxes.
 Friend Class RunningApp
+    Implements IDisposable
+
     Public ReadOnly Form As Form1
     Public ReadOnly Folder As String
     Private ReadOnly uiThread As Thread
+    Private Shared ReadOnly started As New List(Of Form1)
 
     Public Sub New(Optional folder As String = Nothing)
         Me.Folder = If(folder, Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "app_" & Guid.NewGuid.ToString("N"))).FullName)
@@ -78,8 +81,16 @@ Friend Class RunningApp
         uiThread = New Thread(Sub() RX113_Flash_win7.My.MyApplication.Main(New String() {}))
         uiThread.SetApartmentState(ApartmentState.STA)
         uiThread.Start()
-        RadioOnPort.WaitFor(Function() Application.OpenForms.OfType(Of Form1).Any(Function(f) f.Visible AndAlso f.Text.StartsWith("DJ-X100")), 60)
-        Form = Application.OpenForms.OfType(Of Form1).First()
+        Dim found As Form1 = Nothing
+        RadioOnPort.WaitFor(Function()
+                                Try
+                                    found = Application.OpenForms.OfType(Of Form1).FirstOrDefault(Function(f) Not started.Contains(f) AndAlso f.Visible AndAlso f.Text.StartsWith("DJ-X100"))
+                                Catch ex As InvalidOperationException
+                                End Try
+                                Return found IsNot Nothing
+                            End Function, 60)
+        Form = found
+        started.Add(Form)
     End Sub
 
     Public Function Ui(Of T)(f As Func(Of T)) As T
@@ -106,8 +117,8 @@ Friend Class RunningApp
         Return text
     End Function
 
-    Public Sub Close()
-        Form.Invoke(Sub() Form.Close())
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If uiThread.IsAlive Then Form.BeginInvoke(Sub() Form.Close())
         uiThread.Join(30000)
     End Sub
 End Class

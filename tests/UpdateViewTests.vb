@@ -7,30 +7,39 @@ Public Class UpdateViewTests
     <Fact>
     Public Sub StartShowsEmbeddedVersionsAndListsPorts()
         Using New RadioOnPort("/dev/ttyUSB0", RadioOnPort.OldMot)
-            Dim app As New RunningApp()
-            Assert.Equal("DJ-X100 Ver. 1.01 (CPU 1.02 と DSP 1.02)", app.Ui(Function() app.Form.Text))
-            Assert.Contains("/dev/ttyUSB0", app.Ui(Function() app.Form.cmbComm1.Items.Cast(Of String).ToList()))
-            app.Close()
+            Using app As New RunningApp()
+                Assert.Equal("DJ-X100 Ver. 1.01 (CPU 1.02 と DSP 1.02)", app.Ui(Function() app.Form.Text))
+                Assert.Contains("/dev/ttyUSB0", app.Ui(Function() app.Form.cmbComm1.Items.Cast(Of String).ToList()))
+            End Using
         End Using
     End Sub
 
     <Fact>
     Public Sub UpdateOpensThePortPickedInTheList()
-        Using idle As New RadioOnPort("/dev/ttyUSB0"), radio As New RadioOnPort("/dev/ttyUSB1", RadioOnPort.NewMot, "DigRxx102")
-            Dim app As New RunningApp()
-            Assert.Equal("CPUもDSPも既に指定バージョンになっているため書き換え不要です", app.Update("/dev/ttyUSB1"))
-            Assert.Contains("AL~VER -> ver 1.02", radio.Log)
-            Assert.DoesNotContain(radio.Log, Function(l) l.StartsWith("PG") OrElse l.StartsWith("fw"))
-            app.Close()
+        Using radio0 As New RadioOnPort("/dev/ttyUSB0", RadioOnPort.NewMot, "DigRxx102"), radio1 As New RadioOnPort("/dev/ttyUSB1", RadioOnPort.NewMot, "DigRxx102")
+            Dim picked As String
+            Using app As New RunningApp()
+                picked = OtherPort(app)
+                Assert.Equal("CPUもDSPも既に指定バージョンになっているため書き換え不要です", app.Update(picked))
+            End Using
+            Dim pickedRadio = If(picked = "/dev/ttyUSB0", radio0, radio1), defaultRadio = If(picked = "/dev/ttyUSB0", radio1, radio0)
+            Assert.Contains("AL~VER -> ver 1.02", pickedRadio.Log)
+            Assert.DoesNotContain(pickedRadio.Log, Function(l) l.StartsWith("PG") OrElse l.StartsWith("fw"))
+            Assert.Equal(1, defaultRadio.Log.Count)
         End Using
     End Sub
+
+    ' The one of /dev/ttyUSB0 and /dev/ttyUSB1 that the list did not select at start.
+    Private Shared Function OtherPort(app As RunningApp) As String
+        Return app.Ui(Function() If(CStr(app.Form.cmbComm1.SelectedItem) = "/dev/ttyUSB1", "/dev/ttyUSB0", "/dev/ttyUSB1"))
+    End Function
 
     <Fact>
     Public Sub UpdateRewritesAnOlderRadio()
         Using radio As New RadioOnPort("/dev/ttyUSB0", RadioOnPort.OldMot)
-            Dim app As New RunningApp()
-            Assert.Equal("CPUを書き換えました" & vbCrLf & vbCrLf & "DSPも書き換えました", app.Update("/dev/ttyUSB0"))
-            app.Close()
+            Using app As New RunningApp()
+                Assert.Equal("CPUを書き換えました" & vbCrLf & vbCrLf & "DSPも書き換えました", app.Update("/dev/ttyUSB0"))
+            End Using
             Dim image As New RX113_CPU()
             For Each record In Module_MOT.arMOT
                 image.SetMotData(record)
@@ -50,11 +59,32 @@ Public Class UpdateViewTests
     End Sub
 
     <Fact>
+    Public Sub UpdateRewritesOnlyTheDspOfARadioWithCurrentCpu()
+        Using radio As New RadioOnPort("/dev/ttyUSB0", RadioOnPort.NewMot)
+            Using app As New RunningApp()
+                Assert.Equal("DSPのみ書き換えました" & vbCrLf & vbCrLf & "CPUは既に指定バージョンになっているため書き換え不要です", app.Update("/dev/ttyUSB0"))
+            End Using
+            Assert.DoesNotContain(radio.Log, Function(l) l.StartsWith("PG"))
+            Assert.Contains("DSP DigRxx102", radio.Log)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub UpdateStopsAtARadioOfAnotherModel()
+        Using radio As New RadioOnPort("/dev/ttyUSB0", RadioOnPort.OldMot, opts:="--model DJ-X999")
+            Using app As New RunningApp()
+                Assert.Equal("DJ-X100を接続してください", app.Update("/dev/ttyUSB0"))
+            End Using
+            Assert.DoesNotContain(radio.Log, Function(l) l.StartsWith("AL~FLASH") OrElse l.StartsWith("AL~THRU0"))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub UpdateStopsAtARadioSwitchedOff()
         Using radio As New RadioOnPort("/dev/ttyUSB0", RadioOnPort.OldMot, opts:="--off")
-            Dim app As New RunningApp()
-            Assert.Equal("本体の電源が入っているか確認してください", app.Update("/dev/ttyUSB0"))
-            app.Close()
+            Using app As New RunningApp()
+                Assert.Equal("本体の電源が入っているか確認してください", app.Update("/dev/ttyUSB0"))
+            End Using
             Assert.Equal({"AL~DSPTHRUvr ->   SLEEP"}, radio.Log.Skip(1).ToArray())
         End Using
     End Sub
@@ -62,13 +92,16 @@ Public Class UpdateViewTests
     <Fact>
     Public Sub ClosingSavesThePortAndTheNextStartSelectsIt()
         Using idle As New RadioOnPort("/dev/ttyUSB0"), other As New RadioOnPort("/dev/ttyUSB1")
-            Dim app As New RunningApp()
-            app.Ui(Function() app.Form.cmbComm1.SelectedItem = "/dev/ttyUSB1")
-            app.Close()
-            Assert.Contains("comm:/dev/ttyUSB1", File.ReadAllLines(Path.Combine(app.Folder, "dj-x100_updater.ini")))
-            Dim again As New RunningApp(app.Folder)
-            Assert.Equal("/dev/ttyUSB1", again.Ui(Function() again.Form.cmbComm1.SelectedItem))
-            again.Close()
+            Dim folder, picked As String
+            Using app As New RunningApp()
+                picked = OtherPort(app)
+                app.Form.Invoke(Sub() app.Form.cmbComm1.SelectedItem = picked)
+                folder = app.Folder
+            End Using
+            Assert.Contains("comm:" & picked, File.ReadAllLines(Path.Combine(folder, "dj-x100_updater.ini")))
+            Using again As New RunningApp(folder)
+                Assert.Equal(picked, again.Ui(Function() again.Form.cmbComm1.SelectedItem))
+            End Using
         End Using
     End Sub
 
