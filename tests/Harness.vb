@@ -17,8 +17,10 @@ Friend Class RadioOnPort
     Public ReadOnly DumpDir As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "rt_" & Guid.NewGuid.ToString("N"))).FullName
     Private ReadOnly lines As New List(Of String)
     Private ReadOnly procs As New List(Of Process)
+    Private ReadOnly port As String
 
     Public Sub New(port As String, Optional mot As String = Nothing, Optional dsp As String = "DigRxx101", Optional opts As String = "")
+        Me.port = port
         Dim far As String = DumpDir & "/pty"
         Start("socat", "pty,raw,echo=0,link=" & far & " pty,raw,echo=0,link=" & port)
         WaitFor(Function() File.Exists(port) AndAlso File.Exists(far), 5)
@@ -62,6 +64,7 @@ Friend Class RadioOnPort
             Catch
             End Try
         Next
+        File.Delete(port)
     End Sub
 End Class
 
@@ -91,11 +94,22 @@ Friend Class RunningApp
                             End Function, 60)
         Form = found
         started.Add(Form)
+        Ui(Function() Form.Visible)
     End Sub
 
+    ' Runs f on the program's thread; a program that stops answering fails the test instead of hanging it.
     Public Function Ui(Of T)(f As Func(Of T)) As T
-        Return CType(Form.Invoke(f), T)
+        Dim pending = Form.BeginInvoke(f)
+        If Not pending.AsyncWaitHandle.WaitOne(30000) Then Throw New TimeoutException("the program does not answer")
+        Return CType(Form.EndInvoke(pending), T)
     End Function
+
+    Public Sub Ui(a As Action)
+        Ui(Function()
+               a()
+               Return True
+           End Function)
+    End Sub
 
     ' Presses the update button as a user would and returns the message box that ends it.
     Public Function Update(Optional port As String = Nothing) As String
@@ -113,12 +127,12 @@ Friend Class RunningApp
                                 Return box IsNot Nothing
                             End Function, seconds)
         Dim text = CStr(box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(box))
-        Form.Invoke(Sub() box.Close())
+        Ui(Sub() box.Close())
         Return text
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
         If uiThread.IsAlive Then Form.BeginInvoke(Sub() Form.Close())
-        uiThread.Join(30000)
+        If Not uiThread.Join(30000) Then uiThread.Abort()
     End Sub
 End Class

@@ -95,7 +95,7 @@ Public Class UpdateViewTests
             Dim folder, picked As String
             Using app As New RunningApp()
                 picked = OtherPort(app)
-                app.Form.Invoke(Sub() app.Form.cmbComm1.SelectedItem = picked)
+                app.Ui(Sub() app.Form.cmbComm1.SelectedItem = picked)
                 folder = app.Folder
             End Using
             Assert.Contains("comm:" & picked, File.ReadAllLines(Path.Combine(folder, "dj-x100_updater.ini")))
