@@ -76,7 +76,7 @@ Friend Class RunningApp
     Public ReadOnly Form As Form1
     Public ReadOnly Folder As String
     Private ReadOnly uiThread As Thread
-    Private Shared ReadOnly started As New List(Of Form1)
+    Private Shared ReadOnly started As New List(Of WeakReference)
 
     Public Sub New(Optional folder As String = Nothing)
         Me.Folder = If(folder, Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "app_" & Guid.NewGuid.ToString("N"))).FullName)
@@ -87,13 +87,13 @@ Friend Class RunningApp
         Dim found As Form1 = Nothing
         RadioOnPort.WaitFor(Function()
                                 Try
-                                    found = Application.OpenForms.OfType(Of Form1).FirstOrDefault(Function(f) Not started.Contains(f) AndAlso f.Visible AndAlso f.Text.StartsWith("DJ-X100"))
+                                    found = Application.OpenForms.OfType(Of Form1).FirstOrDefault(Function(f) Not started.Any(Function(w) w.Target Is f) AndAlso f.Visible AndAlso f.Text.StartsWith("DJ-X100"))
                                 Catch ex As InvalidOperationException
                                 End Try
                                 Return found IsNot Nothing
                             End Function, 60)
         Form = found
-        started.Add(Form)
+        started.Add(New WeakReference(Form))
         Ui(Function() Form.Visible)
     End Sub
 
@@ -128,11 +128,15 @@ Friend Class RunningApp
                             End Function, seconds)
         Dim text = CStr(box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(box))
         Ui(Sub() box.Close())
+        ' Until its modal loop has ended, the box would keep the program from closing.
+        RadioOnPort.WaitFor(Function() Ui(Function() Not box.Visible), 10)
         Return text
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
         If uiThread.IsAlive Then Form.BeginInvoke(Sub() Form.Close())
         If Not uiThread.Join(30000) Then uiThread.Abort()
+        ' Its flash images are freed now, not in the middle of the next test's exchanges.
+        GC.Collect()
     End Sub
 End Class

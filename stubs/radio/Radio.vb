@@ -389,10 +389,10 @@ Module Radio
         Log("fw " & hex & " -> fc")
     End Sub
 
-    ' After AL~THRU0: the DSP boot image, taken until 300 ms of silence.
+    ' After AL~THRU0: the DSP boot image, taken until a second of silence.
     Sub TakeBootImage()
         Dim n As Integer = 1
-        Do While GetByte(300) >= 0
+        Do While GetByte(1000) >= 0
             n += 1
         Loop
         thruPending = False
