@@ -1502,6 +1502,17 @@ Partial Class Form1
         Me.lblUpdateTime.AutoSize = True
         Me.lblUpdateTime.Location = New System.Drawing.Point(17, 90)
         '
+        'CvcButton
+        '
+        Me.CvcButton.Location = New System.Drawing.Point(150, 18)
+        Me.CvcButton.Text = "CVC書込"
+        '
+        'chkDoOScheck
+        '
+        Me.chkDoOScheck.AutoSize = True
+        Me.chkDoOScheck.Location = New System.Drawing.Point(240, 22)
+        Me.chkDoOScheck.Text = "OSチェック"
+        '
         'Form1
         '
         Me.AutoScroll = True

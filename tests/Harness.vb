@@ -78,10 +78,19 @@ Friend Class RunningApp
     Private ReadOnly uiThread As Thread
     Private Shared ReadOnly started As New List(Of WeakReference)
 
-    Public Sub New(Optional folder As String = Nothing)
+    Private Declare Function unshare Lib "libc" (flags As Integer) As Integer
+    Private Declare Function sethostname Lib "libc" (name As String, length As IntPtr) As Integer
+
+    ' With machineName, the program's thread alone gets a host name of its own (a new UTS namespace).
+    Public Sub New(Optional folder As String = Nothing, Optional machineName As String = Nothing)
         Me.Folder = If(folder, Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "app_" & Guid.NewGuid.ToString("N"))).FullName)
         Environment.CurrentDirectory = Me.Folder
-        uiThread = New Thread(Sub() RX113_Flash_win7.My.MyApplication.Main(New String() {}))
+        ' The X display is opened first, under the host name its cookie was made for.
+        Dim display = SystemInformation.PrimaryMonitorSize
+        uiThread = New Thread(Sub()
+                                  If machineName IsNot Nothing AndAlso (unshare(&H4000000) <> 0 OrElse sethostname(machineName, New IntPtr(machineName.Length)) <> 0) Then Return
+                                  RX113_Flash_win7.My.MyApplication.Main(New String() {})
+                              End Sub)
         uiThread.SetApartmentState(ApartmentState.STA)
         uiThread.Start()
         Dim found As Form1 = Nothing

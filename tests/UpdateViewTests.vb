@@ -10,6 +10,7 @@ Public Class UpdateViewTests
             Using app As New RunningApp()
                 Assert.Equal("DJ-X100 Ver. 1.01 (CPU 1.02 と DSP 1.02)", app.Ui(Function() app.Form.Text))
                 Assert.Contains("/dev/ttyUSB0", app.Ui(Function() app.Form.cmbComm1.Items.Cast(Of String).ToList()))
+                Assert.False(app.Ui(Function() app.Form.CvcButton.Visible))
             End Using
         End Using
     End Sub
@@ -87,6 +88,26 @@ Public Class UpdateViewTests
             End Using
             Assert.Equal({"AL~DSPTHRUvr ->   SLEEP"}, radio.Log.Skip(1).ToArray())
         End Using
+    End Sub
+
+    ' On PD488 the CVC button writes PS key 62 over the headset port that the settings file's commBT: line picks.
+    <Fact>
+    Public Sub CvcButtonWritesTheHeadsetKeyOnPD488()
+        For Each off In {False, True}
+            Using radio As New RadioOnPort("/dev/ttyUSB0", RadioOnPort.OldMot, opts:=If(off, "--off", ""))
+                Dim folder = Directory.CreateDirectory(Path.Combine(radio.DumpDir, "app")).FullName
+                File.WriteAllText(Path.Combine(folder, "dj-x100_updater.ini"), "commBT:/dev/ttyUSB0" & vbCrLf)
+                Using app As New RunningApp(folder, "PD488")
+                    app.Form.BeginInvoke(Sub() app.Form.CvcButton.PerformClick())
+                    Assert.Equal(If(off, "失敗", "CVC書込完了"), app.NextMessage(30))
+                End Using
+                If off Then
+                    Assert.Equal(Enumerable.Repeat("AL~PSW62,CB9AA971BC11ECCA01FF ->   SLEEP", 3), radio.Log.Skip(1))
+                Else
+                    Assert.Equal({"AL~PSW62,CB9AA971BC11ECCA01FF -> OK", "AL~PSR62 -> CB9AA971BC11ECCA01FF"}, radio.Log.Skip(1))
+                End If
+            End Using
+        Next
     End Sub
 
     <Fact>

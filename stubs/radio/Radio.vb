@@ -20,6 +20,7 @@ Module Radio
     Dim dsp(DSP_SIZE - 1) As Byte
     Dim dspVer As String
     Dim dspTop As Integer = -1                  ' highest DSP address written by fw frames
+    Dim psKeys As New Dictionary(Of String, String)    ' headset PS keys: AL~PSW<key>,<value> / AL~PSR<key>
 
     Dim switchedOff As Boolean
     Dim modelName As String
@@ -260,6 +261,11 @@ Module Radio
                     Dim r As String = ReadRom(cmd)
                     SendLine(r)
                     Log(cmd & " -> " & If(r.Length > 16, r.Length & " hex chars", r))
+                ElseIf cmd.StartsWith("AL~PSW") AndAlso cmd.Contains(",") Then
+                    psKeys(cmd.Substring(6, cmd.IndexOf(","c) - 6)) = cmd.Substring(cmd.IndexOf(","c) + 1)
+                    Answer(cmd, "OK")
+                ElseIf cmd.StartsWith("AL~PSR") AndAlso psKeys.ContainsKey(cmd.Substring(6)) Then
+                    Answer(cmd, psKeys(cmd.Substring(6)))
                 Else
                     Answer(cmd, "NG")
                 End If
