@@ -516,7 +516,7 @@ Partial Public Class Form1
         If (lVal < lLimit Or lVal > uLimit) Then
             Call WriteText(adjTextBox, 2, mVal, mVal)
             Return 7
-        ElseIf (rVal <> 0.0#) Then
+        ElseIf (Len(strData) = 9 And uLimit2 <> 0) Then
             If (rVal < lLimit2 Or rVal > uLimit2) Then
                 Call WriteText(adjTextBox, 2, mVal, mVal)
                 Return 7
@@ -555,8 +555,10 @@ Partial Public Class Form1
         If intType = 1 Then
             adjTextBox = Me.txtAdjBatt1
             strCommand = "AL~ADJBATT1"
-            ' The result of this supply setting is not checked, unlike the 5.0 V case.
-            Call SetPowerSupply(8.0#, 1000)
+            If SetPowerSupply(8.0#, 1000) <> 0 Then
+                Call WriteText(adjTextBox, 2, "Power Supply Err", "")
+                Return 1
+            End If
         Else
             adjTextBox = Me.txtAdjBatt2
             strCommand = "AL~ADJBATT2"
@@ -718,6 +720,7 @@ Partial Public Class Form1
         '2015/10/29
         If RF014SetRfCombo(SG_Lv, dblFreqAdj, RF014BbType.T98Fsk4ContPn9, RF014RfOutMode.Off) <> 0 Then
             Call WriteText(adjTextBox, 2, "RF014 Error", "RF014 Error")
+            Call RF014SetMode(RF014Mode.TxTest)
             Return 5
         End If
 

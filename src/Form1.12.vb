@@ -663,8 +663,8 @@ Partial Public Class Form1
                 Return 5
         End Select
 
-        secondRatio = harmonics.SecondRatio + CType(txtLossTest.Text, Double)
-        thirdRatio = harmonics.ThirdRatio + CType(txtLossTest.Text, Double)
+        secondRatio = harmonics.SecondRatio
+        thirdRatio = harmonics.ThirdRatio
 
         '====== 判定 ======
         If secondRatio > passLevel _

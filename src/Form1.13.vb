@@ -148,14 +148,14 @@ Partial Public Class Form1
             For i = 50 To 1 Step -1
                 Wait(100)
                 strRx = _serialIo.SioSendData("AL~BER", 1000)
-                If strRx = "OOS" Then
-                    WriteText(txtTestAgc, 2, "Out of sync", "")
+                If strRx = "OOS" OrElse strRx = "" Then
+                    WriteText(txtTestAgc, 2, If(strRx = "", "Transceiver Error", "Out of sync"), "")
                     RF014SetMode(RF014Mode.TxTest)
                     Return (4)
                 End If
 
                 ' Only the first six characters of the reply are read as the error value. A reply
-                ' with no leading number reads as 0.
+                ' with no leading number reads as 0; no reply at all fails above.
                 If Val(Mid(strRx, 1, 6)) <> 0 Then
                     If j = 0 Then
                         WriteText(txtTestAgc, 2, "NG(Not 0%)", "")
@@ -224,25 +224,25 @@ Partial Public Class Form1
             Or rdoModelSTJR.Checked = True Or rdoModelGSCR.Checked = True _
             Or rdoModelSTJRT.Checked = True Or rdoModelGSCRT.Checked = True Then
                 If lit < 350 Then
-                    ' Only the first three characters of the number are shown, so decimals are cut
-                    ' rather than rounded. The 2000 mW branch shows four.
-                    WriteText(txtTest1KHZ, 2, Mid(lit, 1, 3) & "mW", "")
+                    ' Only the whole part of the number is shown, so decimals are cut rather than
+                    ' rounded.
+                    WriteText(txtTest1KHZ, 2, Int(lit) & "mW", "")
                     Return (6)
                 End If
-                WriteText(txtTest1KHZ, 1, Mid(lit, 1, 3) & "mW", "")
+                WriteText(txtTest1KHZ, 1, Int(lit) & "mW", "")
             ElseIf rdoModelDPX1.Checked = True Or rdoModelDPX2.Checked = True Then
                 If lit < 300 Then
-                    WriteText(txtTest1KHZ, 2, Mid(lit, 1, 3) & "mW", "")
+                    WriteText(txtTest1KHZ, 2, Int(lit) & "mW", "")
                     Return (6)
                 End If
-                WriteText(txtTest1KHZ, 1, Mid(lit, 1, 3) & "mW", "")
+                WriteText(txtTest1KHZ, 1, Int(lit) & "mW", "")
             Else
                 ' Models in neither group above are held to the 2000 mW limit.
                 If lit < 2000 Then
-                    WriteText(txtTest1KHZ, 2, Mid(lit, 1, 4) & "mW", "")
+                    WriteText(txtTest1KHZ, 2, Int(lit) & "mW", "")
                     Return (6)
                 End If
-                WriteText(txtTest1KHZ, 1, Mid(lit, 1, 4) & "mW", "")
+                WriteText(txtTest1KHZ, 1, Int(lit) & "mW", "")
             End If
 
         End With
@@ -339,8 +339,8 @@ Partial Public Class Form1
         For i = 3 To 1 Step -1
             Wait(1000)
             strRx = _serialIo.SioSendData("AL~BER", 1000)
-            If strRx = "OOS" Then
-                WriteText(txtBox, 2, "Out of sync", "")
+            If strRx = "OOS" OrElse strRx = "" Then
+                WriteText(txtBox, 2, If(strRx = "", "Transceiver Error", "Out of sync"), "")
                 If txtBox.Name = txtX100ber.Name Then
                     'Nothing
                 Else

@@ -272,9 +272,7 @@ Partial Public Class Form1
         Dim i As Long
         Dim j As Long
 
-        ' pi is taken as 3.14 here, not Math.PI. Every value from noise and calc_sens depends on
-        ' it, so changing it shifts all computed sensitivities slightly.
-        pie = 3.14
+        pie = Math.PI
 
         p(0) = 1.0
 

@@ -172,7 +172,7 @@ KEKKA:
             Dim str As String = SelectSaveFile("csv files(*.csv)|*.csv|All files(*.*)|*.*")
             If String.IsNullOrEmpty(str) Then
                 WriteText(Me.txtProgress, 2, "Data save failed.", "データの保存に失敗しました")
-                Exit Sub
+                GoTo KEKKA
             End If
             Dim strFileName As String = str
 
@@ -224,7 +224,7 @@ KEKKA:
             Dim str As String = SelectSaveFile("csv files(*.csv)|*.csv|All files(*.*)|*.*")
             If String.IsNullOrEmpty(str) Then
                 WriteText(Me.txtProgress, 2, "Data save failed.", "データの保存に失敗しました")
-                Exit Sub
+                GoTo KEKKA
             End If
             Dim strFileName As String = str
 
@@ -596,12 +596,12 @@ KEKKA:
         End If
 ' Every branch above reaches this label, so the outline is drawn for every model.
 jump1:
-        e.Graphics.DrawLine(New Pen(Color.Black), New PointF(5, 50), New PointF(183, 50))
-        e.Graphics.DrawLine(New Pen(Color.Black), New PointF(183, 50), New PointF(183, 246))
-        e.Graphics.DrawLine(New Pen(Color.Black), New PointF(183, 246), New PointF(515, 246))
-        e.Graphics.DrawLine(New Pen(Color.Black), New PointF(515, 246), New PointF(515, 415))
-        e.Graphics.DrawLine(New Pen(Color.Black), New PointF(5, 50), New PointF(5, 415))
-        e.Graphics.DrawLine(New Pen(Color.Black), New PointF(5, 415), New PointF(515, 415))
+        e.Graphics.DrawLine(Pens.Black, New PointF(5, 50), New PointF(183, 50))
+        e.Graphics.DrawLine(Pens.Black, New PointF(183, 50), New PointF(183, 246))
+        e.Graphics.DrawLine(Pens.Black, New PointF(183, 246), New PointF(515, 246))
+        e.Graphics.DrawLine(Pens.Black, New PointF(515, 246), New PointF(515, 415))
+        e.Graphics.DrawLine(Pens.Black, New PointF(5, 50), New PointF(5, 415))
+        e.Graphics.DrawLine(Pens.Black, New PointF(5, 415), New PointF(515, 415))
     End Sub
 
 

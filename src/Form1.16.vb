@@ -219,11 +219,9 @@ FIN_:
 
             strFile = strPath
 
-            ' The timestamp goes only into a new file. An existing file gets a second dump
-            ' appended, which doubles the line count the loader checks.
-            If (File.Exists(strFile) = False) Then
-                File.AppendAllText(strFile, Now & vbCrLf, enc)
-            End If
+            ' The file is started anew with the timestamp, so a dump saved over an existing file
+            ' replaces it.
+            File.WriteAllText(strFile, Now & vbCrLf, enc)
 
             ' All 1024 blocks are saved even after a 64-block read. A block shorter than 512
             ' characters produces lines the loader's patterns reject.
@@ -450,7 +448,7 @@ FIN_:
                 For intMODEL = 0 To 7
                     ' The 8 bytes from 0xFFC0 in the image must equal the first 8 characters of
                     ' the WHO reply.
-                    If r8c(&HFFC0 + intMODEL) = Asc(Mid(strRx, intMODEL + 1, 1)) Then
+                    If Mid(strRx, intMODEL + 1, 1) <> "" AndAlso r8c(&HFFC0 + intMODEL) = Asc(Mid(strRx, intMODEL + 1, 1)) Then
 
                     Else
                         Exit For

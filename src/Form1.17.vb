@@ -61,7 +61,7 @@ Partial Public Class Form1
                 ' In every non-ISRI mode, byte 0 carries the sequence number.
                 TxBuff(0) = intTxCounter Mod SOUND_NUMBER
             End If
-            TxLength = 1024
+            TxLength = 1150
         ElseIf chk1024.Checked Then
             If chkSameCharacter.Checked = True Then
                 For a = 0 To 1023
@@ -181,6 +181,8 @@ Partial Public Class Form1
 
         If chkISRI.Checked = True Then
             RxCount = 521
+        ElseIf chk1100byte.Checked Then
+            RxCount = 1150
         ElseIf chk1024.Checked Then
             RxCount = 1024
         ElseIf btnTxRxModeCSR.Checked Then
@@ -690,7 +692,7 @@ exit0:
             GoTo err_set
         End If
         'フレーム数がオーバーかどうかの関数
-        If SoundSetSize + RdSize > SoundFlashSize Then GoTo err_set
+        If SoundSetSize + RdSize > SoundFlashSize Then SoundSetNumber -= 1 : GoTo err_set
 
         ' The clip is copied into the image at SoundSetSize and its bytes are summed as the
         ' checksum. Long keeps the sum from overflowing.

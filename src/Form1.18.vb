@@ -39,7 +39,7 @@ Partial Public Class Form1
 	Dim intErrCode As Integer
 	
 	Dim OutBuffStr As String
-	Dim OutBuff1() As Byte
+	Dim OutBuff1(263) As Byte
 	Dim InBuff() As Byte
 	
 	Friend WithEvents cmbBaud As System.Windows.Forms.ComboBox
@@ -805,7 +805,7 @@ TransExit:
 				OutBuff1(1) = Asc("D")
 				OutBuff1(2) = Asc("W")
 				If FractionFlg = 1 Then
-					OutTotal = FractionSize
+					OutTotal = Math.Min(FractionSize, UnitEnd - MinNum)
 				Else
 					If UnitEnd - MinNum < SOUND_NUMBER Then
 						OutTotal = UnitEnd - MinNum
@@ -1247,7 +1247,7 @@ ExitOccured:
 		txtSoundMax.Text = CStr(SoundNumber)
 		' This shows characters 4 to 10 of the model, so "MN_ALLTYPE" shows "ALLTYPE".
 		txtSoundModel.Text = Mid(SoundModel, 4, 7)
-		txtSoundCode.Text = Hex(SoundSetCode)
+		txtSoundCode.Text = Hex(SoundSetCode).PadLeft(8, "0"c)
 	End Sub
 
 End Class

@@ -7,8 +7,8 @@ Partial Public Class Form1
 
     Dim mot2 As New RX113_CPU
     Dim r8c As New RX113_CPU
-    Private TxBuff As Byte()
-    Private RxBuff As Byte()
+    Private TxBuff(1149) As Byte
+    Private RxBuff(1149) As Byte
     Private arGPS(64) As String
     Private intTxCounter As Integer
     Private intRxCounter As Integer
@@ -455,13 +455,13 @@ L0:
         Dim intTempX As Integer
         Dim strOutFileName As String
 
-        ' The output name replaces ".txt" with "_new.txt". The file is emptied before conversion
-        ' starts.
-        strOutFileName = Regex.Replace(strFileName, "\.txt", "_new.txt")
+        ' The output name replaces a final ".txt" (any case) with "_new.txt", or adds "_new.txt" to
+        ' any other name. The file is emptied before conversion starts.
+        strOutFileName = Regex.Replace(strFileName, "\.txt$", "", RegexOptions.IgnoreCase) & "_new.txt"
         System.IO.File.WriteAllText(strOutFileName, "", charEnc)
 
         ' Any exception ends the conversion silently. Lines already appended stay in the file, and
-        ' the function still returns 0.
+        ' the function returns 1.
         Try
             Dim allLines As String() = System.IO.File.ReadAllLines(strFileName, charEnc)
             Dim arLines(0 To allLines.Length - 1) As String
@@ -514,6 +514,7 @@ L0:
 
             Next
         Catch ex As Exception
+            Return 1
         End Try
 
         Return 0
@@ -561,6 +562,7 @@ L0:
 
             ReadPoint += chunk
         End While
+        objFileStream.Close()
 
         '予測なので弾く
         If (arReadData(0) <> &H42) OrElse (arReadData(1) <> &H4D) Then

@@ -49,6 +49,8 @@ Partial Public Class Form1
             readOffset += ReadSize
             restSize -= ReadSize
         Loop
+        ' The whole file is in memory now, so the stream is closed before any early return.
+        fs.Close()
 
         Dim bmp_file_size, bmp_size, bmp_start, p, q, r, s As Integer
         Dim V_Size, H_Size, H_Size_align As Integer
@@ -139,20 +141,24 @@ Partial Public Class Form1
             For r = V_Size - 1 To 0 Step -1
                 For p = 0 To H_Size - 1
                     ary_color_source(r, p * 4 + 0) = (myBytes(q))
-                    binMono(r * 960 + p * 4 + 0) = (myBytes(q))
+                    binMono(r * H_Size_align + p * 4 + 0) = (myBytes(q))
                     q = q + 1
                     ary_color_source(r, p * 4 + 1) = (myBytes(q))
-                    binMono(r * 960 + p * 4 + 1) = (myBytes(q))
+                    binMono(r * H_Size_align + p * 4 + 1) = (myBytes(q))
                     q = q + 1
                     ary_color_source(r, p * 4 + 2) = (myBytes(q))
-                    binMono(r * 960 + p * 4 + 2) = (myBytes(q))
+                    binMono(r * H_Size_align + p * 4 + 2) = (myBytes(q))
                     q = q + 1
                     ary_color_source(r, p * 4 + 3) = 0
-                    binMono(r * 960 + p * 4 + 3) = 0
+                    binMono(r * H_Size_align + p * 4 + 3) = 0
                 Next
+                ' Each 24-bit row is padded to a 4-byte boundary as well.
+                Do Until ((q - bmp_start) Mod 4 = 0)
+                    q = q + 1
+                Loop
                 For p = H_Size * 4 To H_Size_align - 1
                     ary_color_source(r, p * 1) = 0
-                    binMono(r * 960 + p * 1) = 0
+                    binMono(r * H_Size_align + p * 1) = 0
                 Next
             Next
         End If
@@ -186,8 +192,9 @@ Partial Public Class Form1
                 IO.File.AppendAllText(strFileMono, strTmp + vbCrLf, sjisEnc)
             Next
         Catch
-            ' A write error is only shown; the function still returns False.
+            ' A write error is shown and reported as True, like the other failures.
             MsgBox(Err.Description)
+            Return True
         End Try
 
         fs.Close()
@@ -197,14 +204,14 @@ Partial Public Class Form1
     Private Function UpdateDSPlist(ByVal strFile As String) As Boolean
         Dim i As Integer
         Dim k As Integer
-        ' The history holds at most 65 entries; when the list is empty the loop is skipped and k
-        ' stays 0.
+        ' The history holds at most 65 entries: the new file and the first 64 kept. When the list
+        ' is empty the loop is skipped and k stays 0.
         Dim contents(64) As String
 
         cmbDSPlistUpdating = 1
 
         If cmbDSP.Items.Count <> 0 Then
-            For i = 0 To cmbDSP.Items.Count - 1
+            For i = 0 To Math.Min(cmbDSP.Items.Count, 64) - 1
                 contents(i) = cmbDSP.Items.Item(i)
             Next
         End If
@@ -247,7 +254,7 @@ Partial Public Class Form1
             cmbMOT113listUpdating = 1
 
             If cmbMOT113.Items.Count <> 0 Then
-                For i = 0 To cmbMOT113.Items.Count - 1
+                For i = 0 To Math.Min(cmbMOT113.Items.Count, 64) - 1
                     contents(i) = cmbMOT113.Items.Item(i)
                 Next
             End If
@@ -338,7 +345,7 @@ Partial Public Class Form1
             txtUSBvendorID.Visible = True
             ' The high byte at FE0F46 comes before the low byte at FE0F45, and Hex adds no leading
             ' zero, so bytes &H0A and &H05 show as "0xA5".
-            txtUSBvendorID.Text = "0x" & Hex(targetCPU(&HFE0F46)) & Hex(targetCPU(&HFE0F45))
+            txtUSBvendorID.Text = "0x" & Hex(targetCPU(&HFE0F46)).PadLeft(2, "0"c) & Hex(targetCPU(&HFE0F45)).PadLeft(2, "0"c)
             ' The FB0000 block is used only when it starts with ASCII "ver "; otherwise the same
             ' three fields are read from F80000.
             If (targetCPU(&HFB0000) = &H76 AndAlso targetCPU(&HFB0001) = &H65 AndAlso targetCPU(&HFB0002) = &H72 AndAlso targetCPU(&HFB0003) = &H20) Then
@@ -762,6 +769,7 @@ Partial Public Class Form1
             readOffset += readSize
             restSize -= readSize
         Loop
+        fs.Close()
 
         Dim ary_color_source(63, 131) As Byte
 

@@ -19,6 +19,10 @@ Partial Public Class Form1
         strDmy = txtSMS.Text
         strDmy = Regex.Replace(strDmy, "(0x|,|\r|\n|\t|\s)", "") '余分な文字を削除（0x、カンマ、スペース、改行、タブ）
         strDmy2 = strDmy
+        If Not Regex.IsMatch(strDmy, "^[0-9A-Fa-f]*$") Then
+            MessageBox.Show("フォーマットエラー", Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Exit Sub
+        End If
         ii = 0
         Do While (strDmy <> "")
             ' Two hex digits make one byte; a lone final digit is read as one byte, e.g. "A" gives
@@ -609,7 +613,7 @@ BTclear10:
         End If
 
         ' The number then steps by one so repeated presses walk through the numbers.
-        bank = txtBtVoiceNumber.Text
+        bank = Val(txtBtVoiceNumber.Text)
         bank = bank + 1
         txtBtVoiceNumber.Text = bank
         txtBtVoiceNumber.SelectAll()
@@ -631,7 +635,7 @@ BTclear10:
                 End If
             End If
 
-            bank = txtBtVoiceNumber.Text
+            bank = Val(txtBtVoiceNumber.Text)
             bank = bank + 1
             txtBtVoiceNumber.Text = bank
             txtBtVoiceNumber.SelectAll()
@@ -711,7 +715,7 @@ BTclear10:
             ElseIf strHFname = "" Then
                 strSave = "失敗(HF名前不可読出)"
                 GoTo saveERR
-            ElseIf Mid(strHFname, 1, 7) = "DRARALIN-" OrElse Mid(strHFname, 1, 3) = "AL-" Then
+            ElseIf Mid(strHFname, 1, 9) = "DRARALIN-" OrElse Mid(strHFname, 1, 3) = "AL-" Then
             Else
                 strSave = "失敗(HF名前不正？)"
                 GoTo saveERR

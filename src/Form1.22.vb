@@ -240,6 +240,9 @@ ERR:
                     listPairing.Items.Add(Mid(strRx, 1, 99))
                 Next
                 Exit Do
+            Else
+                MsgBox("ペアリング情報を取得できませんでした")
+                Exit Do
             End If
         Loop
         _serialIo.SioClose()
@@ -728,7 +731,7 @@ EXITPOINT:
                 txtConfirmEMS87cmd.Text = strEMS87PSkeyCharge & vbCrLf & strEMS87PSkeyGain
             End If
         Else
-            WriteHFmodel("EME83WNC")
+            WriteHFmodel("EME83B")
         End If
     End Sub
 

@@ -318,8 +318,9 @@ Err08220:
 
         Dim ret As Integer
 
-        ' DeviceId 0 means no supply is open, so the button toggles between open and close.
-        If DeviceId = 0 Then
+        ' DeviceId 0 (or a failed open's negative value) means no supply is open, so the button
+        ' toggles between open and close.
+        If DeviceId <= 0 Then
 
 
             ' ======================================
@@ -512,11 +513,11 @@ Err08220:
     End Function
 
     ''' <summary>
-    ''' DeviceId 0 means nothing is open. After closing it is reset so SetPowerSupply opens again.
+    ''' DeviceId 0 or below means nothing is open. After closing it is reset so SetPowerSupply opens again.
     ''' </summary>
     Private Sub ReleasePowerSupply()
 
-        If DeviceId = 0 Then
+        If DeviceId <= 0 Then
             Exit Sub
         End If
 

@@ -24,8 +24,8 @@ Partial Public Class Form1
     '環境や機種用の変数
     Private mot24base As New RX113_CPU 'class。最初にロードしたOSが入る
 
-    Dim _registers2571() As String
-    Dim _registers2485() As String
+    Dim _registers2571(43) As String
+    Dim _registers2485(7) As String
 
 #Region "F38AG"
 #Region "KAN"
@@ -41,7 +41,7 @@ Partial Public Class Form1
             strRx = _serialIo.SioSendData("AL~TESTAGING", 1000)
             strRx = _serialIo.SioSendData("AL~ROM001BW1B", 1000)
         End If
-        If strRx = "" Then
+        If str <> "OK" AndAlso strRx = "" Then
             MsgBox("ERR")
         End If
         _serialIo.SioClose()
@@ -110,7 +110,7 @@ Partial Public Class Form1
                     ' uppercase hex digits. Lowercase hex or trailing spaces make the line be
                     ' skipped.
                     If System.Text.RegularExpressions.Regex.IsMatch(lines(i), "^R[0-9]*\t0x[0-9A-F]{6}$") Then
-                        _registers2571(i) = Regex.Replace(lines(i), "^R[0-9]*\t0x", "")
+                        _registers2571(count) = Regex.Replace(lines(i), "^R[0-9]*\t0x", "")
                         count += 1
                     Else
                     End If
@@ -193,7 +193,7 @@ EndSubRoutine:
             If (Strings.Right(sFileName, 3) = "txt") Then
                 For i = 0 To lines.Length - 1
                     If System.Text.RegularExpressions.Regex.IsMatch(lines(i), "^R[0-9]*\t0x[0-9A-F]{6}$") Then
-                        _registers2485(i) = Regex.Replace(lines(i), "^R[0-9]*\t0x", "")
+                        _registers2485(count) = Regex.Replace(lines(i), "^R[0-9]*\t0x", "")
                         count += 1
                     Else
                     End If
@@ -339,7 +339,7 @@ success:
 
             For i = 0 To lines.Length - 1
                 If System.Text.RegularExpressions.Regex.IsMatch(lines(i), "^R[0-9]*\t0x[0-9A-F]{6}$") Then
-                    _registers2571(i) = Regex.Replace(lines(i), "^R[0-9]*\t0x", "")
+                    _registers2571(count) = Regex.Replace(lines(i), "^R[0-9]*\t0x", "")
                     count += 1
                 Else
                 End If

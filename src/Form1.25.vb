@@ -74,6 +74,7 @@ Partial Public Class Form1
         ' The boot image goes out first while the device is in boot mode. The commands after it
         ' rely on the loaded loader.
         txtDSP.Text = SendBootImage()
+        If txtDSP.Text = "" Then GoTo ERREXIT
 
         _serialIo.CRLF = True                                               'Enableと同時にBootモードから i10/gpモード CR+LFがtrueでないといけない
 

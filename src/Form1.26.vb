@@ -156,7 +156,7 @@ Partial Public Class Form1
 
                             Exit For
                         End If
-                        If cpu(&HFFFF00 + z) <> Asc(Mid(sndResult, z + 1, 1)) Then
+                        If Mid(sndResult, z + 1, 1) = "" OrElse cpu(&HFFFF00 + z) <> Asc(Mid(sndResult, z + 1, 1)) Then
                             Exit For
                         End If
                     Next
@@ -181,6 +181,10 @@ Partial Public Class Form1
             End If
             Wait(500 + (z * 100))
         Next
+        If sndResult <> "OK" Then
+            MessageBox.Show("機種設定に失敗しました", "CPU", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            GoTo EndLabel
+        End If
         'F3FF00WA5 によるアラインメント調整値参照許可
         '本体でCPUリセットを行うと、この設定はリセットされてしまう
         Wait(500)
@@ -191,6 +195,10 @@ Partial Public Class Form1
             End If
             Wait(500 + (z * 100))
         Next
+        If sndResult <> "OK" Then
+            MessageBox.Show("アラインメント調整値参照許可に失敗しました", "CPU", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            GoTo EndLabel
+        End If
         Wait(500)
 
         ' The port is closed before the baud rate changes, so the flash runs at the cmbBaudFlash
@@ -246,6 +254,8 @@ vercheckok:
             End If
             Wait(1000)
             btnDSPwrite_Click(sender, e)
+            ' Lime marks a finished DSP write; after a failure (already shown) no success is reported.
+            If txtDSP.BackColor <> Color.Lime Then GoTo EndLabel
         End If
 
         lblUpdateProgress.Text = ""

@@ -250,7 +250,7 @@ Partial Public Class Form1
                         CheckCsvFile = 5
                         Exit Function
                     ElseIf (strAr(0) = "") Then
-                    ElseIf (Mid(strAr(0), 1, 7) = "DRARALIN-" OrElse Mid(strAr(0), 1, 3) = "AL-") Then
+                    ElseIf (Mid(strAr(0), 1, 9) = "DRARALIN-" OrElse Mid(strAr(0), 1, 3) = "AL-") Then
                         ' The combined check runs first so that a row matching both values reports
                         ' 3 instead of 1. Column 2 holds the serial and column 3 holds the
                         ' address.

@@ -707,7 +707,7 @@ Partial Public Class Form1
 
 
             chkTestFreq2.Left = 192
-            chkTestFreq2.Top = arTestPosition(12)
+            chkTestFreq2.Top = If(rdoModelSTJRT.Checked Or rdoModelGSCRT.Checked, chkTestBatt.Top, arTestPosition(12))
 
 
             ' The BT group sits to the right of the FSK column. Its check box is at 192 + 228 =

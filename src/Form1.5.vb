@@ -88,6 +88,7 @@ Partial Public Class Form1
 
         cnt1 = 0
         chkTestTemp.Left = 13 : chkTestTemp.Top = arNarrowPosition(cnt1) : cnt1 += 1
+        If rdoModelDC15.Checked Then chkTestFreq2.Left = 13 : chkTestFreq2.Top = arNarrowPosition(cnt1) : cnt1 += 1
         chkTestFreq.Left = 13 : chkTestFreq.Top = arNarrowPosition(cnt1) : cnt1 += 1
         chkTestPowH.Left = 13 : chkTestPowH.Top = arNarrowPosition(cnt1) : cnt1 += 1
         chkTestPowM.Left = 13 : chkTestPowM.Top = arNarrowPosition(cnt1) : cnt1 += 1
@@ -101,13 +102,14 @@ Partial Public Class Form1
         chkTestBER.Left = 13 : chkTestBER.Top = arNarrowPosition(cnt1) : cnt1 += 1
         chkTest1KHZ.Left = 13 : chkTest1KHZ.Top = arNarrowPosition(cnt1) : cnt1 += 1
         ' Batt and Current are hidden above but still take the last two slots. Because they come
-        ' last, they leave no gap among the visible rows. The test column uses 14 slots, or 15
-        ' with Dev2.
+        ' last, they leave no gap among the visible rows. The test column uses 14 slots, or 16
+        ' with Freq2 and Dev2.
         chkTestBatt.Left = 13 : chkTestBatt.Top = arNarrowPosition(cnt1) : cnt1 += 1
         chkTestCurrent.Left = 13 : chkTestCurrent.Top = arNarrowPosition(cnt1) : cnt1 += 1
 
         cnt1 = 0
         txtTestTemp.Left = 79 : txtTestTemp.Top = arNarrowPosition(cnt1) - 2 : cnt1 += 1
+        If rdoModelDC15.Checked Then txtTestFreq2.Left = 79 : txtTestFreq2.Top = arNarrowPosition(cnt1) - 2 : cnt1 += 1
         txtTestFreq.Left = 79 : txtTestFreq.Top = arNarrowPosition(cnt1) - 2 : cnt1 += 1
         txtTestPowH.Left = 79 : txtTestPowH.Top = arNarrowPosition(cnt1) - 2 : cnt1 += 1
         txtTestPowM.Left = 79 : txtTestPowM.Top = arNarrowPosition(cnt1) - 2 : cnt1 += 1
@@ -181,6 +183,7 @@ Partial Public Class Form1
             ' Callers cannot assume the file exists.
             rtn = [of].FileName
         End If
+        [of].Dispose()
 
         Return rtn
     End Function

@@ -72,6 +72,7 @@ msgend:
             System.Threading.Thread.Sleep(100)
             _serialIo.BAUD_RATE = cmbBaudFlash.SelectedItem
             If _serialIo.SioSendData("AL", 200) = "OK" Then GoTo uartgood
+            GoTo msgend
 
 uartgood:
             'ModelNameCheck
@@ -89,7 +90,7 @@ uartgood:
                             i = 8
                             Exit For
                         End If
-                        If cpu(&HFFFF00 + i) <> Asc(Mid(mv, 1 + i, 1)) Then Exit For
+                        If Mid(mv, 1 + i, 1) = "" OrElse cpu(&HFFFF00 + i) <> Asc(Mid(mv, 1 + i, 1)) Then Exit For
                     Next
                     '先頭6文字 XEDC46から先は載っているのに、末尾がまともに読めない時があるようだ。CPUが関係しているのかもしれません。
                     If i <> 8 Then
@@ -248,7 +249,7 @@ endsub:
         If strRx <> "" Then
             If txt = "AL~LCD" Then
                 'この戻しの文字列はShift JISです。
-                ReDim buf(Len(strRx) - 1)
+                ReDim buf((Len(strRx) + 1) \ 2 - 1)
                 Do While strRx <> ""
                     buf(i) = "&H" & Mid(strRx, 1, 2)
                     strRx = Mid(strRx, 3)

@@ -98,6 +98,7 @@ Partial Public Class Form1
             End If
         End If
 
+        txtLossAdj.Text = Val(txtLossAdj.Text)
         '=== 機種の確認
         strModel = _serialIo.SioSendData("AL~WHO", 200)
 
@@ -245,7 +246,6 @@ Partial Public Class Form1
             If Val(txt5Wadj.Text) > 4500 AndAlso Val(txt5Wadj.Text) < 6000 Then arTxPower(2) = 10 * Math.Log10(Val(txt5Wadj.Text))
         End If
         '--- αの設定
-        txtLossAdj.Text = Val(txtLossAdj.Text)
         SG_ADJ_AGC_START = SG_ADJ_AGC_START_BASE + txtLossAdj.Text
         ' The AGC start level is capped at 50 whatever the loss value.
         If SG_ADJ_AGC_START > 50 Then
@@ -356,9 +356,9 @@ Partial Public Class Form1
                 retry = 15
                 While retry
                     WriteText(txtProgress, 0, "Wait for staring : " & retry, "起動待ち。リトライ残り" & retry & "回")
-                    retry -= 1
                     Wait(1000)
                     If _serialIo.SioSendData("AL~RUN?", 100) = "OK" Then Exit While
+                    retry -= 1
                 End While
             End If
             If retry = 0 Then

@@ -47,7 +47,7 @@ Partial Public Class Form1
                 btnTest_Click_sub(sender, e)
                 ' Reads the temperature the test just left in txtTestTemp, giving one
                 ' tab-separated line per channel.
-                txtRes.Text = txtRes.Text & cmbCHtest.SelectedItem & vbTab & txtTestTemp.Text & vbCr
+                txtRes.Text = txtRes.Text & cmbCHtest.SelectedItem & vbTab & txtTestTemp.Text & vbCrLf
             Next
         Else
             btnTest_Click_sub(sender, e)

@@ -110,6 +110,9 @@ Partial Public Class Form1
             End If
         End If
 
+        '_Normarizing
+        txtLossTest.Text = Val(txtLossTest.Text)
+
         '_MODEL_CHECK__________
         strModel = _serialIo.SioSendData("AL~WHO", 200)
         ' Replies are compared exactly, trailing spaces included (e.g. "DJ-DPX1 ", "XESTJR  "), so
@@ -150,8 +153,7 @@ Partial Public Class Form1
             dHarmLevel(1) = -61
             dHarmLevel(2) = -61
             If rdoModelSTJR.Checked OrElse rdoModelSTJRT.Checked Then
-                ' This sum and the others up to the CS level use the raw loss text, before the Val
-                ' normalization further down.
+                ' This sum and the others use the loss text as normalized by Val above.
                 SG_TEST_BER = SG_TEST_BER_BASE_STJR + txtLossTest.Text
             ElseIf rdoModelGSCR.Checked Then
                 SG_TEST_BER = SG_TEST_BER_BASE_GSCR + txtLossTest.Text
@@ -284,9 +286,6 @@ Partial Public Class Form1
             SG_TEST_CS = SG_TEST_CS_BASE + txtLossTest.Text
         End If
 
-        '_Normarizing
-        txtLossTest.Text = Val(txtLossTest.Text)
-
         SG_TEST_SQL5 = SG_TEST_SQL5_BASE + txtLossTest.Text
         SG_TEST_SMT_OFF = SG_TEST_SMT_OFF_BASE + txtLossTest.Text
         SG_TEST_SMT2_OFF = SG_TEST_SMT2_OFF_BASE + txtLossTest.Text
@@ -385,9 +384,9 @@ Partial Public Class Form1
                 k = 15
                 Do While k <> 0
                     WriteText(txtProgress, 0, "Wait for staring : " & k, "起動待ち。リトライ残り" & k & "回")
-                    k -= 1
                     Wait(1000)
                     If _serialIo.SioSendData("AL~RUN?", 100) = "OK" Then Exit Do
+                    k -= 1
                 Loop
             End If
             ' When the first RUN? answers OK, k still holds the nonzero count left by the earlier
@@ -492,7 +491,7 @@ Partial Public Class Form1
         End If
         If chkTestDev.Visible AndAlso chkTestDev.Checked Then
             WriteText(txtProgress, 0, "Start DEV test", "DEV検査開始")
-            If rdoModelS70.Checked OrElse rdoModelS71.Checked OrElse rdoModelBU70D.Checked OrElse rdoModelDPX1.Checked OrElse rdoModelDPX2.Checked OrElse rdoModelSTJR.Checked OrElse rdoModelGSCR.Checked OrElse rdoModelSTJRT.Checked OrElse rdoModelGSCRT.Checked Then
+            If rdoModelGen.Checked OrElse rdoModelS70.Checked OrElse rdoModelS71.Checked OrElse rdoModelBU70D.Checked OrElse rdoModelDPX1.Checked OrElse rdoModelDPX2.Checked OrElse rdoModelSTJR.Checked OrElse rdoModelGSCR.Checked OrElse rdoModelSTJRT.Checked OrElse rdoModelGSCRT.Checked Then
                 ' 1178.94 to 1227.06 is 1203 ± 2% (± 24.06). The group below uses 1203 ± 120 (1083
                 ' to 1323).
                 iRet = TestDevProc("DEV", 1178.94, 1227.06)

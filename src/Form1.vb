@@ -28,8 +28,8 @@ Partial Public Class Form1
         If System.Environment.MachineName = "PD351" Then
             SaveIniFile("d:\dpx1_ini_bk\dpx1_" + DateTime.Now.ToString("yyyy_MMdd_HHmm_ss") + ".ini")
         End If
-        If DeviceId <> 0 Then
-            ' Runs only while a device is open (nonzero id); the reset to 0 keeps a later close
+        If DeviceId > 0 Then
+            ' Runs only while a device is open (positive id); the reset to 0 keeps a later close
             ' from reusing the released handle.
             TMI_RemoteLocal(DeviceId)
             TMI_HandleClose(DeviceId)

@@ -386,7 +386,8 @@ Public Class RX113_CPU
                 txt.Text = Hex(i)
                 Do
                     If Not Form1._serialIo.SioSendBinData(sBuff, rBuff, &H3FF + 8 + 1, 4, 1000) Then
-                        Exit Do
+                        success = False
+                        GoTo alldone
                     End If
                     If rBuff(0) = Asc("P") And rBuff(1) = Asc("G") And rBuff(2) = &HD And rBuff(3) = &HA Then
                         Exit Do

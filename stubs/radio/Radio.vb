@@ -1,7 +1,7 @@
 ' Stand-in for the radio, not the product.
 ' It plays the handheld on one end of a pty pair, so the updater can be run against it.
 '
-' mono Radio.exe <pty path> <cpu .mot file> <dsp version> [--off] [--model NAME] [--dump DIR]
+' mono Radio.exe <pty path> <cpu .mot file> <dsp version> [--off] [--model NAME] [--dump DIR] [--mute-pg]
 
 Imports System.Collections.Generic
 Imports System.Globalization
@@ -23,6 +23,7 @@ Module Radio
     Dim psKeys As New Dictionary(Of String, String)    ' headset PS keys: AL~PSW<key>,<value> / AL~PSR<key>
 
     Dim switchedOff As Boolean
+    Dim mutePg As Boolean                       ' PG frames are taken and never answered
     Dim modelName As String
     Dim dumpDir As String
 
@@ -42,6 +43,8 @@ Module Radio
             Select Case args(i)
                 Case "--off"
                     switchedOff = True
+                Case "--mute-pg"
+                    mutePg = True
                 Case "--model"
                     i += 1
                     If i < args.Length Then modelName = args(i)
@@ -342,6 +345,10 @@ Module Radio
                 Log("BE" & ranges.ToString() & " -> BE")
             Case "PG"
                 Dim a As Integer = CInt(BigEndian(f, 4, 3))
+                If mutePg Then
+                    Log("PG " & a.ToString("X6") & " -> (no answer)")
+                    Return
+                End If
                 For i As Integer = 0 To 1023
                     flash((a + i) And &HFFFFFF) = f(7 + i)
                 Next
