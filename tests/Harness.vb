@@ -92,6 +92,8 @@ Friend Class RunningApp
                                   RX113_Flash_win7.My.MyApplication.Main(New String() {})
                               End Sub)
         uiThread.SetApartmentState(ApartmentState.STA)
+        ' A program stuck in a modal box fails its test and does not keep the runner from ending.
+        uiThread.IsBackground = True
         uiThread.Start()
         Dim found As Form1 = Nothing
         RadioOnPort.WaitFor(Function()
@@ -143,8 +145,13 @@ Friend Class RunningApp
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        If uiThread.IsAlive Then Form.BeginInvoke(Sub() Form.Close())
-        If Not uiThread.Join(30000) Then uiThread.Abort()
+        ' A close asked for while a message box's modal loop is still ending can be lost, so it is asked again.
+        Dim sw = Stopwatch.StartNew()
+        Do While uiThread.IsAlive AndAlso sw.Elapsed.TotalSeconds < 30
+            Form.BeginInvoke(Sub() Form.Close())
+            uiThread.Join(2000)
+        Loop
+        If uiThread.IsAlive Then uiThread.Abort()
         ' Its flash images are freed now, not in the middle of the next test's exchanges.
         GC.Collect()
     End Sub

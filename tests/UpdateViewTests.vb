@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.Reflection
 Imports RX113_Flash_win7
 
 ' The jobs of the update view, through the program's own Form1 against the radio stand-in.
@@ -87,6 +88,31 @@ Public Class UpdateViewTests
                 Assert.Equal("本体の電源が入っているか確認してください", app.Update("/dev/ttyUSB0"))
             End Using
             Assert.Equal({"AL~DSPTHRUvr ->   SLEEP"}, radio.Log.Skip(1).ToArray())
+        End Using
+    End Sub
+
+    ' A page the radio does not answer stops the update as failed, not as rewritten.
+    <Fact>
+    Public Sub UpdateFailsWhenAFlashPageIsNotAnswered()
+        Using radio As New RadioOnPort("/dev/ttyUSB0", RadioOnPort.OldMot, opts:="--mute-pg")
+            Using app As New RunningApp()
+                Assert.Equal("CPUの書き換えに失敗しました", app.Update("/dev/ttyUSB0"))
+            End Using
+            Assert.Equal(1, radio.Log.Where(Function(l) l.StartsWith("PG")).Count())
+            Assert.DoesNotContain("ED -> ED", radio.Log)
+        End Using
+    End Sub
+
+    ' An image whose model name runs past the radio's reply is the wrong file.
+    <Fact>
+    Public Sub UpdateRefusesAnImageWithALongerModelName()
+        Using radio As New RadioOnPort("/dev/ttyUSB0", RadioOnPort.OldMot)
+            Using app As New RunningApp()
+                Dim cpu = CType(GetType(Form1).GetField("cpu", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(app.Form), RX113_CPU)
+                app.Ui(Sub() cpu(&HFFFF07) = Asc("0"))
+                Assert.Equal("DJ-X100のファイルを選択してください", app.Update("/dev/ttyUSB0"))
+            End Using
+            Assert.DoesNotContain(radio.Log, Function(l) l.StartsWith("AL~FLASH"))
         End Using
     End Sub
 

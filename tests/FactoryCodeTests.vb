@@ -1,0 +1,132 @@
+Imports System.IO
+Imports System.Reflection
+Imports System.Text
+Imports RX113_Flash_win7
+
+' The hidden factory tabs' code, reached through Form1's own methods in the running program.
+Public Class FactoryCodeTests
+
+    ' Runs one of Form1's own methods on the program's thread; what it throws is returned.
+    Private Shared Function Run(app As RunningApp, name As String, ParamArray args() As Object) As Object
+        Return app.Ui(Function()
+                          Try
+                              Return GetType(Form1).GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(app.Form, args)
+                          Catch ex As TargetInvocationException
+                              Return ex.InnerException
+                          End Try
+                      End Function)
+    End Function
+
+    ' Starts one of Form1's handlers that ends in a message box and returns that box's text.
+    Private Shared Function Press(app As RunningApp, name As String, Optional args() As Object = Nothing) As String
+        Dim handler = GetType(Form1).GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance)
+        app.Form.BeginInvoke(Sub() handler.Invoke(app.Form, If(args, New Object() {app.Form, EventArgs.Empty})))
+        Return app.NextMessage(30)
+    End Function
+
+    <Fact>
+    Public Sub FileConversionsWriteBesideTheirInput()
+        Using app As New RunningApp()
+            ' A font list whose name ends in upper-case .TXT keeps its lines; the glyph goes to font_new.txt.
+            Dim font = Path.Combine(app.Folder, "font.TXT")
+            Dim glyph = {String.Join(",", Enumerable.Repeat("0xFF", 16)), String.Join(",", Enumerable.Repeat("0x00", 16))}
+            File.WriteAllLines(font, glyph)
+            Assert.Equal(0, Run(app, "FontConvertProc", font))
+            Assert.Equal(glyph, File.ReadAllLines(font))
+            Assert.Equal(1, File.ReadAllLines(Path.Combine(app.Folder, "font_new.txt")).Length)
+
+            ' A 24-bit bitmap 10 wide pads each 30-byte row to 32; the bottom row comes first.
+            Dim bmp(54 + 64 - 1) As Byte
+            Encoding.ASCII.GetBytes("BM").CopyTo(bmp, 0)
+            BitConverter.GetBytes(bmp.Length).CopyTo(bmp, 2)
+            BitConverter.GetBytes(54).CopyTo(bmp, 10)
+            BitConverter.GetBytes(10).CopyTo(bmp, 18)
+            BitConverter.GetBytes(2).CopyTo(bmp, 22)
+            bmp(28) = 24
+            For k = 0 To 29
+                bmp(54 + k) = &HFF
+            Next
+            bmp(84) = &H77 : bmp(85) = &H77
+            Dim image = Path.Combine(app.Folder, "lcd.bmp")
+            File.WriteAllBytes(image, bmp)
+            Assert.Equal(False, Run(app, "ConvertBMPtoBin", image))
+            Assert.Equal({"0000000000", "1110111011"}, File.ReadAllLines(Path.Combine(app.Folder, "lcd.h")))
+        End Using
+    End Sub
+
+    ' The MOT and DSP histories keep the new file and at most 64 others.
+    <Fact>
+    Public Sub HistoriesKeepAtMost65Entries()
+        Using idle As New RadioOnPort("/dev/ttyUSB0")
+            Dim folder = Directory.CreateDirectory(Path.Combine(idle.DumpDir, "app")).FullName
+            Dim ini = Enumerable.Range(0, 64).SelectMany(Function(k) {"dspHistory:d" & k & ".bin", "mot113history:m" & k & ".mot"}).ToList()
+            ini.Add("dspHistory:d64.bin")
+            ini.Add("mot113history:" & RadioOnPort.NewMot)
+            File.WriteAllLines(Path.Combine(folder, "dj-x100_updater.ini"), ini)
+            Using app As New RunningApp(folder)
+                ' The start selects the first DSP entry; it and the 63 after it are kept.
+                Assert.Equal(64, app.Ui(Function() app.Form.cmbDSP.Items.Count))
+                Assert.Null(app.Ui(Function()
+                                       Try
+                                           app.Form.cmbMOT113.SelectedIndex = 64
+                                           Return Nothing
+                                       Catch ex As Exception
+                                           Return ex
+                                       End Try
+                                   End Function))
+                Assert.Equal(65, app.Ui(Function() app.Form.cmbMOT113.Items.Count))
+                Assert.Equal(RadioOnPort.NewMot, app.Ui(Function() app.Form.cmbMOT113.Items(0)))
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TextInputsAreCheckedBeforeUse()
+        Using idle As New RadioOnPort("/dev/ttyUSB0")
+            Using app As New RunningApp()
+                ' Whitening takes hex digits only and says so.
+                app.Ui(Sub() app.Form.txtSMS.Text = "12-34")
+                Assert.Equal("フォーマットエラー", Press(app, "btnWhitening_Click"))
+                ' An empty voice number counts as 0 and steps to 1, by button and by Enter.
+                app.Ui(Sub() app.Form.txtBtVoiceNumber.Text = "")
+                Assert.Null(Run(app, "btnBtVoice_Click", app.Form, EventArgs.Empty))
+                Assert.Equal("1", app.Ui(Function() app.Form.txtBtVoiceNumber.Text))
+                app.Ui(Sub() app.Form.txtBtVoiceNumber.Text = "x")
+                Assert.Null(Run(app, "txtBtVoiceNumber_KeyDown", app.Form, New KeyEventArgs(Keys.Enter)))
+                Assert.Equal("1", app.Ui(Function() app.Form.txtBtVoiceNumber.Text))
+                ' A headset list row named with the nine-character prefix is a headset row.
+                Dim list = Path.Combine(app.Folder, "hs.csv")
+                File.WriteAllLines(list, {"name,version,serial,address,date", "DRARALIN-001,1,S1,A1,d"})
+                Assert.Equal(0, Run(app, "CheckCsvFile", list, "S2", "A2"))
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DisplaysShowWhatWasSet()
+        Using app As New RunningApp()
+            ' The sound code keeps its leading zero, as the radio reads it back.
+            GetType(Form1).GetField("SoundSetCode", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(app.Form, CLng(&HABCDEF1))
+            Run(app, "ProgMemoryBerState", 0)
+            Assert.Equal("0ABCDEF1", app.Ui(Function() app.Form.txtSoundCode.Text))
+            ' STJRT puts Freq RX on the Batt row, beside its field.
+            app.Ui(Sub() app.Form.rdoModelSTJRT.Checked = True)
+            Run(app, "PutControlS70")
+            Assert.Equal(app.Ui(Function() app.Form.txtTestFreq2.Top + 2), app.Ui(Function() app.Form.chkTestFreq2.Top))
+        End Using
+    End Sub
+
+    ' EME83B writes the EME83B name to the headset port that commBT: picks.
+    <Fact>
+    Public Sub EME83BButtonWritesItsOwnName()
+        Using radio As New RadioOnPort("/dev/ttyUSB0", RadioOnPort.OldMot)
+            Dim folder = Directory.CreateDirectory(Path.Combine(radio.DumpDir, "app")).FullName
+            File.WriteAllText(Path.Combine(folder, "dj-x100_updater.ini"), "commBT:/dev/ttyUSB0" & vbCrLf)
+            Using app As New RunningApp(folder)
+                Press(app, "btnEME83B_Click")
+            End Using
+            Assert.Contains("AL~PSW2D,414C494E434F2D656D6538336200 -> OK", radio.Log)
+        End Using
+    End Sub
+
+End Class
