@@ -1,6 +1,7 @@
 Imports System.IO
 Imports System.Reflection
 Imports System.Text
+Imports System.Threading.Tasks
 Imports RX113_Flash_win7
 
 ' The hidden factory tabs' code, reached through Form1's own methods in the running program.
@@ -113,6 +114,62 @@ Public Class FactoryCodeTests
             app.Ui(Sub() app.Form.rdoModelSTJRT.Checked = True)
             Run(app, "PutControlS70")
             Assert.Equal(app.Ui(Function() app.Form.txtTestFreq2.Top + 2), app.Ui(Function() app.Form.chkTestFreq2.Top))
+        End Using
+    End Sub
+
+    ' An S2 record of text at addr.
+    Private Shared Function Record(addr As Integer, text As String) As String
+        Dim bytes = {CByte(text.Length + 4), CByte(addr >> 16), CByte((addr >> 8) And &HFF), CByte(addr And &HFF)}.Concat(Encoding.ASCII.GetBytes(text)).ToArray()
+        Return "S2" & String.Concat(bytes.Select(Function(b) b.ToString("X2"))) & (255 - (bytes.Sum(Function(b) CInt(b)) And &HFF)).ToString("X2")
+    End Function
+
+    ' The flash buttons' model check: an image named longer than the radio's reply is another model.
+    <Fact>
+    Public Sub FlashButtonsRefuseAnImageWithALongerModelName()
+        Using radio As New RadioOnPort("/dev/ttyUSB0", RadioOnPort.OldMot)
+            Using app As New RunningApp()
+                Dim cpuMot = Path.Combine(app.Folder, "cpu.mot"), r8cMot = Path.Combine(app.Folder, "r8c.mot")
+                Dim lines = File.ReadAllLines(RadioOnPort.NewMot).ToList()
+                lines.Insert(lines.Count - 1, Record(&HFFFF00, "DJ-X1000"))
+                File.WriteAllLines(cpuMot, lines)
+                File.WriteAllLines(r8cMot, {Record(&HFFC0, "DJ-X1000"), "S804000000FB"})
+                app.Ui(Sub()
+                           app.Form.cmbComm1.SelectedItem = "/dev/ttyUSB0"
+                           app.Form.cmbMOT113.Items.Add(cpuMot)
+                           app.Form.cmbMOT113.SelectedIndex = 0
+                           app.Form.txtMOTx1.Text = r8cMot
+                       End Sub)
+                Assert.Equal("MODEL NG", Press(app, "btnFlash_Click"))
+                Assert.Equal("MODEL NG", Press(app, "btnFlashX1_Click"))
+            End Using
+            Assert.DoesNotContain(radio.Log, Function(l) l.StartsWith("AL~FLASH"))
+        End Using
+    End Sub
+
+    ' The data test's 1100-byte mode sends the whole 1150-byte packet it builds.
+    <Fact>
+    Public Sub DataTestSendsTheWhole1100BytePacket()
+        Using link As New RadioOnPort("/dev/ttyUSB1")
+            Using far As New FileStream(link.DumpDir & "/pty", FileMode.Open, FileAccess.Read)
+                Using app As New RunningApp()
+                    GetType(Form1).GetField("intTestMode", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(app.Form, 1)
+                    app.Ui(Sub()
+                               app.Form.sio2.COMM = "/dev/ttyUSB1"
+                               app.Form.txtMaxDelay.Text = "3"
+                               app.Form.chk1100byte.Checked = True
+                               app.Form.chkSameCharacter.Checked = True
+                           End Sub)
+                    Assert.Null(Run(app, "Timer3_Tick", app.Form, EventArgs.Empty))
+                End Using
+                Dim got(2047) As Byte, n = 0
+                Dim reading = Task.Run(Sub()
+                                           Do While n < 1150
+                                               n += far.Read(got, n, got.Length - n)
+                                           Loop
+                                       End Sub)
+                Assert.True(reading.Wait(5000), n & " bytes came")
+                Assert.Equal(1150, n)
+            End Using
         End Using
     End Sub
 
