@@ -18,10 +18,15 @@ Public Class FactoryCodeTests
                       End Function)
     End Function
 
-    ' Starts one of Form1's handlers that ends in a message box and returns that box's text.
-    Private Shared Function Press(app As RunningApp, name As String, Optional args() As Object = Nothing) As String
+    ' Starts one of Form1's handlers, as a click would, without waiting for it.
+    Private Shared Sub Start(app As RunningApp, name As String)
         Dim handler = GetType(Form1).GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance)
-        app.Form.BeginInvoke(Sub() handler.Invoke(app.Form, If(args, New Object() {app.Form, EventArgs.Empty})))
+        app.Form.BeginInvoke(Sub() handler.Invoke(app.Form, New Object() {app.Form, EventArgs.Empty}))
+    End Sub
+
+    ' Starts a handler that ends in a message box and returns that box's text.
+    Private Shared Function Press(app As RunningApp, name As String) As String
+        Start(app, name)
         Return app.NextMessage(30)
     End Function
 
@@ -170,6 +175,47 @@ Public Class FactoryCodeTests
                 Assert.True(reading.Wait(5000), n & " bytes came")
                 Assert.Equal(1150, n)
             End Using
+        End Using
+    End Sub
+
+    ' Register exports read their values in order, whatever lines come before them.
+    <Fact>
+    Public Sub RegisterFilesTakeTheirValuesInOrder()
+        Using idle As New RadioOnPort("/dev/ttyUSB0")
+            Using app As New RunningApp()
+                Dim regs = Path.Combine(app.Folder, "regs.txt"), regs8 = Path.Combine(app.Folder, "regs8.txt")
+                File.WriteAllLines(regs, {"header"}.Concat(Enumerable.Range(0, 44).Select(Function(k) "R" & k & vbTab & "0x" & (k * &H10000 + 1).ToString("X6"))))
+                File.WriteAllLines(regs8, {"header"}.Concat(Enumerable.Range(0, 8).Select(Function(k) "R" & k & vbTab & "0x" & (k + &HAB0000).ToString("X6"))))
+                app.Ui(Sub() app.Form.cmbComm1.SelectedItem = "/dev/ttyUSB0")
+                Start(app, "btn2571txt2mac_Click")
+                app.ChooseFile(regs)
+                Assert.Equal("変換成功", app.NextMessage(30))
+                Dim mac = File.ReadAllLines(Directory.GetFiles(app.Folder, "regs_*.mac").Single())
+                Assert.Contains("VALUE00=1", mac)
+                Assert.Contains("NAME43=R43", mac)
+                Start(app, "btnLoadWrite2571_Click")
+                app.ChooseFile(regs)
+                Assert.Equal("書込み失敗(AL~2571H000001)", app.NextMessage(30))
+                Start(app, "btnLoadWrite2485_Click")
+                app.ChooseFile(regs8)
+                Assert.Equal("書込み失敗(AL~2485AB0000)", app.NextMessage(30))
+            End Using
+        End Using
+    End Sub
+
+    ' Saving the EEPROM dump over an existing file replaces it.
+    <Fact>
+    Public Sub EepromDumpReplacesTheFileItIsSavedOver()
+        Using app As New RunningApp()
+            Dim dump = Path.Combine(app.Folder, "eeprom.txt")
+            File.WriteAllText(dump, "old" & vbCrLf)
+            Start(app, "btnSaveAllEEPROMtoPC_Click")
+            app.ChooseFile(dump, confirm:=True)
+            Assert.Equal("保存成功", app.NextMessage(30))
+            Dim lines = File.ReadAllLines(dump)
+            Assert.DoesNotContain("old", lines)
+            Assert.Equal(1 + 4096, lines.Length)
+            Assert.StartsWith("[00000] ", lines(1))
         End Using
     End Sub
 

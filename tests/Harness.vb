@@ -131,10 +131,33 @@ Friend Class RunningApp
         Return NextMessage(120)
     End Function
 
+    ' Answers the program's open or save dialog with path, as a user typing it and pressing the
+    ' dialog's button; confirm also says OK to replacing an existing file.
+    Public Sub ChooseFile(path As String, Optional confirm As Boolean = False)
+        Dim dialog As Form = Nothing
+        RadioOnPort.WaitFor(Function()
+                                dialog = Ui(Function() Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Visible AndAlso f.GetType().Name = "DialogForm"))
+                                Return dialog IsNot Nothing
+                            End Function, 30)
+        ' The click is not waited for: a confirmation box may hold it.
+        Form.BeginInvoke(Sub()
+                             dialog.Controls.OfType(Of ComboBox).First(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown).Text = path
+                             dialog.Controls.OfType(Of Button).First(Function(b) b.Text = "Open" OrElse b.Text = "Save").PerformClick()
+                         End Sub)
+        If Not confirm Then Return
+        Dim box As Form = Nothing
+        RadioOnPort.WaitFor(Function()
+                                box = Ui(Function() Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Visible AndAlso f.GetType().Name = "MessageBoxForm"))
+                                Return box IsNot Nothing
+                            End Function, 10)
+        Form.BeginInvoke(Sub() box.Controls.OfType(Of Button).First(Function(b) b.Text = "OK").PerformClick())
+        RadioOnPort.WaitFor(Function() Ui(Function() Not box.Visible), 10)
+    End Sub
+
     Public Function NextMessage(seconds As Integer) As String
         Dim box As Form = Nothing
         RadioOnPort.WaitFor(Function()
-                                box = Ui(Function() Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f IsNot Form AndAlso f.Visible))
+                                box = Ui(Function() Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Visible AndAlso f.GetType().Name = "MessageBoxForm"))
                                 Return box IsNot Nothing
                             End Function, seconds)
         Dim text = CStr(box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(box))
@@ -148,7 +171,10 @@ Friend Class RunningApp
         ' A close asked for while a message box's modal loop is still ending can be lost, so it is asked again.
         Dim sw = Stopwatch.StartNew()
         Do While uiThread.IsAlive AndAlso sw.Elapsed.TotalSeconds < 30
-            Form.BeginInvoke(Sub() Form.Close())
+            Try
+                Form.BeginInvoke(Sub() Form.Close())
+            Catch ex As InvalidOperationException
+            End Try
             uiThread.Join(2000)
         Loop
         If uiThread.IsAlive Then uiThread.Abort()
