@@ -219,6 +219,28 @@ Public Class FactoryCodeTests
         End Using
     End Sub
 
+    ' A headset named with the nine-character prefix is saved to the serial list.
+    <Fact>
+    Public Sub HeadsetSerialSaveTakesTheLongPrefix()
+        Using radio As New RadioOnPort("/dev/ttyUSB0", RadioOnPort.OldMot)
+            Dim folder = Directory.CreateDirectory(Path.Combine(radio.DumpDir, "app")).FullName
+            File.WriteAllText(Path.Combine(folder, "dj-x100_updater.ini"), "commBT:/dev/ttyUSB0" & vbCrLf)
+            Dim sio As New serial_io With {.COMM = "/dev/ttyUSB0", .ECHO = True}
+            Assert.Equal("OK", sio.SioSendData("AL~PSW2D," & String.Concat(Encoding.ASCII.GetBytes("DRARALIN-001").Select(Function(b) b.ToString("X2"))), 1000))
+            sio.SioClose()
+            Dim list = Path.Combine(folder, "hs.csv")
+            Using app As New RunningApp(folder)
+                app.Ui(Sub()
+                           app.Form.txtBTserialSaveFile.Text = list
+                           app.Form.txtBTserial.Text = "001"
+                           app.Form.chkIgnore2442BC.Checked = True
+                       End Sub)
+                Assert.StartsWith("保存成功", Press(app, "btnBTserialSave_Click"))
+            End Using
+            Assert.StartsWith("DRARALIN-001,,001,", File.ReadAllLines(list)(1))
+        End Using
+    End Sub
+
     ' EME83B writes the EME83B name to the headset port that commBT: picks.
     <Fact>
     Public Sub EME83BButtonWritesItsOwnName()
