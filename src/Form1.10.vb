@@ -746,9 +746,9 @@ Partial Public Class Form1
         '----  Adj OK  -----------------------------------------
         If cnt Then
             Dim valMw As Double, valMw2() As String
-            ' Converts the final reading (dBm, with the bench loss) to mW and drops the fraction by splitting at the decimal point: 37
-            ' gives 5011.87, shown as "5011mW". A whole result has no point and is shown
-            ' unchanged.
+            ' Converts the final reading (dBm, with the bench loss) to mW and drops the fraction by
+            ' splitting at the decimal point: 37 gives 5011.87, shown as "5011mW". A whole result
+            ' has no point and is shown unchanged.
             valMw = 10 ^ ((monitor.TxRfPower + txtLossAdj.Text) / 10)
             valMw2 = valMw.ToString.Split(".")
             Call WriteText(txt, 1, valMw2(0) & "mW", valMw2(0) & "mW")
