@@ -134,32 +134,30 @@ Friend Class RunningApp
     ' Answers the program's open or save dialog with path, as a user typing it and pressing the
     ' dialog's button; confirm also says OK to replacing an existing file.
     Public Sub ChooseFile(path As String, Optional confirm As Boolean = False)
-        Dim dialog As Form = Nothing
-        RadioOnPort.WaitFor(Function()
-                                dialog = Ui(Function() Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Visible AndAlso f.GetType().Name = "DialogForm"))
-                                Return dialog IsNot Nothing
-                            End Function, 30)
+        Dim dialog = WaitForForm("DialogForm", 30)
         ' The click is not waited for: a confirmation box may hold it.
         Form.BeginInvoke(Sub()
                              dialog.Controls.OfType(Of ComboBox).First(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown).Text = path
                              dialog.Controls.OfType(Of Button).First(Function(b) b.Text = "Open" OrElse b.Text = "Save").PerformClick()
                          End Sub)
         If Not confirm Then Return
-        Dim box As Form = Nothing
-        RadioOnPort.WaitFor(Function()
-                                box = Ui(Function() Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Visible AndAlso f.GetType().Name = "MessageBoxForm"))
-                                Return box IsNot Nothing
-                            End Function, 10)
+        Dim box = WaitForForm("MessageBoxForm", 10)
         Form.BeginInvoke(Sub() box.Controls.OfType(Of Button).First(Function(b) b.Text = "OK").PerformClick())
         RadioOnPort.WaitFor(Function() Ui(Function() Not box.Visible), 10)
     End Sub
 
-    Public Function NextMessage(seconds As Integer) As String
-        Dim box As Form = Nothing
+    ' The first visible form of the program whose class (Mono's own) is named typeName.
+    Private Function WaitForForm(typeName As String, seconds As Integer) As Form
+        Dim found As Form = Nothing
         RadioOnPort.WaitFor(Function()
-                                box = Ui(Function() Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Visible AndAlso f.GetType().Name = "MessageBoxForm"))
-                                Return box IsNot Nothing
+                                found = Ui(Function() Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Visible AndAlso f.GetType().Name = typeName))
+                                Return found IsNot Nothing
                             End Function, seconds)
+        Return found
+    End Function
+
+    Public Function NextMessage(seconds As Integer) As String
+        Dim box = WaitForForm("MessageBoxForm", seconds)
         Dim text = CStr(box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(box))
         Ui(Sub() box.Close())
         ' Until its modal loop has ended, the box would keep the program from closing.
