@@ -542,7 +542,7 @@ exit0:
                             wkResult = SetSoundWtData(SectionName, wkCount)   '次の音声の１回分の登録
                             If wkResult = 0 Then GoTo OverSize
 
-                            ProgMemoryBerState(SoundSetSize)
+                            ProgMemoryBarState(SoundSetSize)
                             SectionName = Mid(FilenameName, 18, 10)
                             wkCount = 0                                      '書き込み数値クリア
                             txtLastVoiceNumber.Text = txtLastVoiceNumber.Text + 1
@@ -564,7 +564,7 @@ exit0:
             wkResult = SetSoundWtData(SectionName, wkCount)   '次の音声の１回分の登録
             If wkResult = 0 Then GoTo OverSize
             setSoundCode()
-            ProgMemoryBerState(SoundSetSize)
+            ProgMemoryBarState(SoundSetSize)
         Else
             GoTo err_set
         End If
@@ -826,8 +826,8 @@ err_set:
         txtSoundCodeRead.Text = "" 'ストップモード
         txtSoundCodeRead.BackColor = Color.White 'ノーマル色
 
-        ProgMemoryBerState(0) 'プログラムメモリー検査
-        ProgWriteBerState(0, 0)    'プログラムメモリー検査
+        ProgMemoryBarState(0) 'プログラムメモリー検査
+        ProgWriteBarState(0, 0)    'プログラムメモリー検査
 
 
     End Sub

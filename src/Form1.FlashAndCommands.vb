@@ -658,7 +658,7 @@ endsub:
         _serialIo.SioClose()
         ' The test runs only if the progress text shows success, in either English or Japanese.
         If txtProgress.Text = "Success adjusting" OrElse txtProgress.Text = "調整が終了しました" Then
-            If chkAdjAndTest.Checked = True Then btnTest_Cliick(sender, e)
+            If chkAdjAndTest.Checked = True Then btnTest_Click(sender, e)
         End If
     End Sub
 

@@ -556,7 +556,7 @@ Partial Public Class Form1
                         MessageBox.Show("Add NG", "NG", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                     Else
                         '11は音声入れない時、それでも進む
-                        ProgWriteBerState(0, 0)
+                        ProgWriteBarState(0, 0)
 
                         btnFlashX1_Click(sender, e)
 
@@ -592,7 +592,7 @@ Partial Public Class Form1
         End If
 
         _serialIo.SioClose()
-        ProgWriteBerState(0, 0)
+        ProgWriteBarState(0, 0)
         TabControl1.Enabled = True
 
     End Sub

@@ -36,7 +36,7 @@ Partial Public Class Form1
     Friend WithEvents txtTestTemp As System.Windows.Forms.TextBox
     Friend WithEvents chkAllCh As System.Windows.Forms.CheckBox
 
-    Private Sub btnTest_Cliick(sender As Object, e As EventArgs) Handles btnTest.Click
+    Private Sub btnTest_Click(sender As Object, e As EventArgs) Handles btnTest.Click
         If chkAllCh.Checked Then
             txtRes.Text = ""
             Dim z As Integer

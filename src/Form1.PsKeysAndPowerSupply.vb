@@ -249,7 +249,7 @@ NoErrRestart:
 
     End Sub
 
-    Private Sub btn0822cvc_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CvcButton.Click
+    Private Sub CvcButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CvcButton.Click
 
         EnableOrDisableButton(False)
 

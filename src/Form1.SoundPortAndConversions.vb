@@ -47,7 +47,7 @@ Partial Public Class Form1
     Friend WithEvents chkBMPtoBINonly As System.Windows.Forms.CheckBox
 
 
-    Private Sub ProgWriteBerState(ByVal NowValue As Integer, ByVal MaxValue As Integer)
+    Private Sub ProgWriteBarState(ByVal NowValue As Integer, ByVal MaxValue As Integer)
         ' Maximum is set before Value, because ProgressBar throws if Value exceeds Maximum.
         ProgWriteBar.Maximum = MaxValue
         ProgWriteBar.Value = NowValue
@@ -63,7 +63,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub SetBaudRat(ByRef Rate As Integer)
+    Private Sub SetBaudRate(ByRef Rate As Integer)
         MSComm1.BaudRate = Rate
         'Bit
         MSComm1.DataBits = 8
@@ -232,7 +232,7 @@ Partial Public Class Form1
         Dim intTmpBaud As Integer
 
         intTmpBaud = cmbBaud.SelectedItem
-        SetBaudRat(intTmpBaud)
+        SetBaudRate(intTmpBaud)
         cmbBaud.SelectedItem = intTmpBaud
 
         OutBuffStr = ""

@@ -271,7 +271,7 @@ Partial Public Class Form1
 		Dim CheckPeriod As Boolean
 		
 		'通信速度設定
-		SetBaudRat(cmbBaud.SelectedItem)
+		SetBaudRate(cmbBaud.SelectedItem)
 		
 		OutBuffStr = ""
 		
@@ -290,7 +290,7 @@ Partial Public Class Form1
 			FractionSize = SoundFlashSize \ 2
 		End If
 		
-		ProgWriteBerState(0, StartAddress)
+		ProgWriteBarState(0, StartAddress)
 		
 		' ReadSize is the length of the command including its CR, and SendSize is 4 more. A return
 		' below SendSize is handled as a timeout.
@@ -305,7 +305,7 @@ Partial Public Class Form1
 		Else
 			GoTo ErrTimeOutFor
 		End If
-		ProgWriteBerState(FractionSize, StartAddress)
+		ProgWriteBarState(FractionSize, StartAddress)
 		
 		ReadSize = 11
 		SendSize = 15
@@ -314,7 +314,7 @@ Partial Public Class Form1
 		If SioRet >= SendSize Then
 			RecvCode = OKorNG(ReadSize)
 			If RecvCode = 0 Then
-				ProgWriteBerState(StartAddress, StartAddress)
+				ProgWriteBarState(StartAddress, StartAddress)
 				
 				SoundErase = RecvCode
 			Else
@@ -346,7 +346,7 @@ TransExit:
 		Dim RecvCode As Short
 		
 		'通信速度設定
-		SetBaudRat(cmbBaud.SelectedItem)
+		SetBaudRate(cmbBaud.SelectedItem)
 		
 		OutBuffStr = ""
 		
@@ -360,7 +360,7 @@ TransExit:
 			GoTo ErrTimeOutFor
 		End If
 		
-		ProgWriteBerState(0, SoundFlashSize)
+		ProgWriteBarState(0, SoundFlashSize)
 		
 		ReadSize = 9
 		SendSize = 13
@@ -369,7 +369,7 @@ TransExit:
 		If SioRet >= SendSize Then
 			RecvCode = OKorNG(ReadSize)
 			If RecvCode = 0 Then
-				ProgWriteBerState(SoundFlashSize, SoundFlashSize)
+				ProgWriteBarState(SoundFlashSize, SoundFlashSize)
 				
 				SoundCheckSum = RecvCode
 			Else
@@ -400,7 +400,7 @@ TransExit:
 		Dim RecvCode As Short
 		
 		'通信速度設定
-		SetBaudRat(cmbBaud.SelectedItem)
+		SetBaudRate(cmbBaud.SelectedItem)
 		
 		OutBuffStr = ""
 		
@@ -413,7 +413,7 @@ TransExit:
 			GoTo ErrTimeOutFor
 		End If
 		
-		ProgWriteBerState(0, SoundFlashSize)
+		ProgWriteBarState(0, SoundFlashSize)
 		
 		Dim Buff As String
 		Buff = ""
@@ -431,7 +431,7 @@ TransExit:
 		If SioRet >= SendSize Then
 			RecvCode = OKorNG(ReadSize)
 			If RecvCode = 0 Then
-				ProgWriteBerState(SoundFlashSize, SoundFlashSize)
+				ProgWriteBarState(SoundFlashSize, SoundFlashSize)
 				
 				SoundCheckSumAdd = RecvCode
 			Else
@@ -463,7 +463,7 @@ TransExit:
 		Dim RecvData As Long
 		
 		'通信速度設定
-		SetBaudRat(cmbBaud.SelectedItem)
+		SetBaudRate(cmbBaud.SelectedItem)
 		
 		OutBuffStr = ""
 		
@@ -513,7 +513,7 @@ TransExit:
 		Dim RecvStr As String
 		
 		'通信速度設定
-		SetBaudRat(cmbBaud.SelectedItem)
+		SetBaudRate(cmbBaud.SelectedItem)
 		
 		OutBuffStr = ""
 		
@@ -588,7 +588,7 @@ ErrExit:
 		Dim AddEnable As Short = 0
 
 		'通信速度設定
-		SetBaudRat(cmbBaud.SelectedItem)
+		SetBaudRate(cmbBaud.SelectedItem)
 
 		OutBuffStr = ""
 
@@ -600,8 +600,8 @@ ErrExit:
 			GoTo ErrTimeOutFor
 		End If
 
-		ProgWriteBerState(0, SoundFlashSize)
-		ProgWriteBerState(SoundFlashSize \ 2, SoundFlashSize)
+		ProgWriteBarState(0, SoundFlashSize)
+		ProgWriteBarState(SoundFlashSize \ 2, SoundFlashSize)
 
 		' Only the first SoundSetNumber rows are cleared, and the row of an empty slot stays zero.
 		For UnitCounter = 0 To SoundSetNumber - 1
@@ -701,7 +701,7 @@ ErrExit:
 			GoTo ErrTimeOutFor
 		End If
 
-		ProgWriteBerState(SoundFlashSize, SoundFlashSize)
+		ProgWriteBarState(SoundFlashSize, SoundFlashSize)
 
 		RecvCode = SoundWrite(StartAddress, ReadCode)
 		If RecvCode <> 0 Then GoTo ErrTimeOutFor
@@ -754,7 +754,7 @@ TransExit:
 		Dim FractionFlg As Short
 		
 		'通信速度設定
-		SetBaudRat(cmbBaud.SelectedItem)
+		SetBaudRate(cmbBaud.SelectedItem)
 		
 		OutBuffStr = ""
 		
@@ -796,7 +796,7 @@ TransExit:
 			FractionFlg = 0
 		End If
 		
-		ProgWriteBerState(MinNum, UnitEnd)
+		ProgWriteBarState(MinNum, UnitEnd)
 		
 		While MinNum < UnitEnd
 			ItemCounter = 0
@@ -857,7 +857,7 @@ TransExit:
 			
 			FractionFlg = 0
 			MinNum = MinNum + OutTotal
-			ProgWriteBerState(MinNum, UnitEnd)
+			ProgWriteBarState(MinNum, UnitEnd)
 		End While
 
 ' The info area from SoundFlashSize up to SoundAllSize is always written, including when only info
@@ -1043,7 +1043,7 @@ ErrExit:
 			MessageBox.Show("Erase OK", "OK", MessageBoxButtons.OK)
 		End If
 		
-		ProgWriteBerState(0, 0)
+		ProgWriteBarState(0, 0)
 		TabControl1.Enabled = True
 	End Sub
 	
@@ -1061,7 +1061,7 @@ ErrExit:
 			MessageBox.Show("Matching OK", "OK", MessageBoxButtons.OK)
 		End If
 		
-		ProgWriteBerState(0, 0)
+		ProgWriteBarState(0, 0)
 		TabControl1.Enabled = True
 	End Sub
 	
@@ -1103,7 +1103,7 @@ ErrExit:
 
 ExitOccured:
 
-		ProgWriteBerState(0, 0)
+		ProgWriteBarState(0, 0)
 		TabControl1.Enabled = True
 	End Sub
 	
@@ -1216,7 +1216,7 @@ SkipCheckSum:
 		
 ExitOccured: 
 		
-		ProgWriteBerState(0, 0)
+		ProgWriteBarState(0, 0)
 		TabControl1.Enabled = True
 	End Sub
 
@@ -1231,7 +1231,7 @@ ExitOccured:
 	' ==============================================================================
 	'   処理概要 : 読込・書込のバーを表示
 	'   引数1　：読込・書込の終了アドレス
-	Private Sub ProgMemoryBerState(ByVal NowValue As Integer)
+	Private Sub ProgMemoryBarState(ByVal NowValue As Integer)
 		' Maximum is set before Value because ProgressBar throws if Value lies outside 0 to
 		' Maximum. NowValue must therefore be between 0 and SoundFlashSize.
 		ProgMemoryBar.Maximum = SoundFlashSize

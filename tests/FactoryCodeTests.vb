@@ -113,7 +113,7 @@ Public Class FactoryCodeTests
         Using app As New RunningApp()
             ' The sound code keeps its leading zero, as the radio reads it back.
             GetType(Form1).GetField("SoundSetCode", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(app.Form, CLng(&HABCDEF1))
-            Run(app, "ProgMemoryBerState", 0)
+            Run(app, "ProgMemoryBarState", 0)
             Assert.Equal("0ABCDEF1", app.Ui(Function() app.Form.txtSoundCode.Text))
             ' STJRT puts Freq RX on the Batt row, beside its field.
             app.Ui(Sub() app.Form.rdoModelSTJRT.Checked = True)
