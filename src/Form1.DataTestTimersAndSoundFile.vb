@@ -40,12 +40,12 @@ Partial Public Class Form1
             Next
             ' Byte 9, the first payload byte after the 9-byte header, is replaced by the sequence
             ' number that Timer4_Tick checks; 9 + 512 = 521 bytes.
-            TxBuff(9) = intTxCounter Mod SOUND_NUMBER
+            TxBuff(9) = intTxCounter Mod 256
             TxLength = 521
         ElseIf chk1100byte.Checked Then
             If chkSameCharacter.Checked = True Then
                 For a = 0 To 1149
-                    TxBuff(a) = intTxCounter Mod SOUND_NUMBER
+                    TxBuff(a) = intTxCounter Mod 256
                 Next
             Else
                 For a = 0 To 512 - 1
@@ -59,13 +59,13 @@ Partial Public Class Form1
                     TxBuff(a) = CByte("&H" & Mid(arGPS((intTxCounter Mod 64) + 1), 1 + (a - 1024) * 2, 2))
                 Next
                 ' In every non-ISRI mode, byte 0 carries the sequence number.
-                TxBuff(0) = intTxCounter Mod SOUND_NUMBER
+                TxBuff(0) = intTxCounter Mod 256
             End If
             TxLength = 1150
         ElseIf chk1024.Checked Then
             If chkSameCharacter.Checked = True Then
                 For a = 0 To 1023
-                    TxBuff(a) = intTxCounter Mod SOUND_NUMBER
+                    TxBuff(a) = intTxCounter Mod 256
                 Next
             Else
                 For a = 0 To 512 - 1
@@ -74,31 +74,31 @@ Partial Public Class Form1
                 For a = 512 To 1024 - 1
                     TxBuff(a) = CByte("&H" & Mid(arGPS((intTxCounter Mod 64) + 1), 1 + (a - 512) * 2, 2))
                 Next
-                TxBuff(0) = intTxCounter Mod SOUND_NUMBER
+                TxBuff(0) = intTxCounter Mod 256
             End If
             TxLength = 1024
         ElseIf btnTxRxModeCSR.Checked Then
             If chkSameCharacter.Checked = True Then
                 For a = 0 To 400 - 1
-                    TxBuff(a) = intTxCounter Mod SOUND_NUMBER
+                    TxBuff(a) = intTxCounter Mod 256
                 Next
             Else
                 For a = 0 To 400 - 1
                     TxBuff(a) = CByte("&H" & Mid(arGPS(intTxCounter Mod 64), 1 + a * 2, 2))
                 Next
-                TxBuff(0) = intTxCounter Mod SOUND_NUMBER
+                TxBuff(0) = intTxCounter Mod 256
             End If
             TxLength = 400
         Else
             If chkSameCharacter.Checked = True Then
                 For a = 0 To 512 - 1
-                    TxBuff(a) = intTxCounter Mod SOUND_NUMBER
+                    TxBuff(a) = intTxCounter Mod 256
                 Next
             Else
                 For a = 0 To 512 - 1
                     TxBuff(a) = CByte("&H" & Mid(arGPS(intTxCounter Mod 64), 1 + a * 2, 2))
                 Next
-                TxBuff(0) = intTxCounter Mod SOUND_NUMBER
+                TxBuff(0) = intTxCounter Mod 256
             End If
             TxLength = 512
         End If
@@ -226,8 +226,8 @@ Partial Public Class Form1
 
             ' The sequence byte sits at hex position wkB of the dump. Position 19 is byte 9, just
             ' after the 9-byte ISRI header, and position 1 is byte 0. It must equal intRxCounter
-            ' Mod SOUND_NUMBER, so a lost, repeated or reordered packet fails here.
-            If Val("&H" & Mid(wk, wkB, 2)) <> intRxCounter Mod SOUND_NUMBER Then
+            ' Mod 256, so a lost, repeated or reordered packet fails here.
+            If Val("&H" & Mid(wk, wkB, 2)) <> intRxCounter Mod 256 Then
                 'データチェックＮＧの場合
                 If txtTestStatus.ForeColor = Color.Black Then
                     If (rdoRetry1.Checked = True And intTxRxRetryCounter = 0) Or (rdoRetry2.Checked = True And intTxRxRetryCounter < 2) Then
@@ -730,7 +730,7 @@ exit0:
         SoundReadState(18) = CByte(((wkChk >> 16) And &HFF&))       '比べ
         SoundReadState(19) = CByte(((wkChk >> 8) And &HFF&))        '比べ
         SoundReadState(20) = CByte(wkChk And &HFF&)             '比べ
-        SoundReadState(21) = CByte(&HFF)   '空白
+        SoundReadState(21) = &HFF   '空白
         Dim wkState As Integer
 
         wkState = 0

@@ -263,19 +263,19 @@ EXIT1:
             binBuf(6) = Asc(Mid(adrStr, 5, 1))
             binBuf(7) = Asc(Mid(adrStr, 6, 1))
 
-            If ln > SOUND_NUMBER Then
-                For i = 0 To SOUND_NUMBER - 1
+            If ln > 256 Then
+                For i = 0 To 255
                     binBuf(8 + i) = binDSP(adrSend + i)
                 Next
-                ln = ln - SOUND_NUMBER
-                adrSend = adrSend + SOUND_NUMBER
+                ln = ln - 256
+                adrSend = adrSend + 256
             Else
                 For i = 0 To ln - 1
                     binBuf(8 + i) = binDSP(adrSend + i)
                 Next
                 ' The last partial frame is padded with 0xFF. This matches the erased-fill value
                 ' the checksum in btnDSPwrite_Click assumes for unwritten bytes.
-                For i = ln To SOUND_NUMBER - 1
+                For i = ln To 255
                     binBuf(8 + i) = &HFF
                 Next
                 adrSend = adrSend + ln

@@ -304,7 +304,7 @@ FIN_:
             Next
 
             ' 4096 is 1024 blocks times 4 lines, which is exactly what the save routine writes.
-            If lineCount = SOUND_NUMBER Or lineCount = 4096 Then
+            If lineCount = 256 Or lineCount = 4096 Then
                 MessageBox.Show("読出成功", Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Information)
                 btnAllWrite.Enabled = True
             Else

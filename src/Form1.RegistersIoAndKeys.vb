@@ -252,7 +252,7 @@ EndSubRoutine:
             ' The 40-character bit string is reply characters 31 to 54 followed by characters 6 to
             ' 21. ExpandIOstr maps them to chkIO(39) down to chkIO(16), then chkIO(15) down to
             ' chkIO(0).
-            ExpandIOstr(Mid(strRx, 31, SOUND_STATE_BIT) + Mid(strRx, 6, 16))
+            ExpandIOstr(Mid(strRx, 31, 24) + Mid(strRx, 6, 16))
             txtIO.Text = "OK"
             GoTo success
         End If

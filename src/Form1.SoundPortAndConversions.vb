@@ -572,12 +572,12 @@ L0:
         End If
 
         intBMPsize = 0
-        ' Header fields are little-endian, and SOUND_NUMBER (256) is the byte base. For example,
+        ' Header fields are little-endian, and 256 is the byte base. For example,
         ' bytes 36 84 03 00 give 0x038436 = 230454, which is 54 + 320*240*3.
         intBMPsize = arReadData(5)
-        intBMPsize = intBMPsize * SOUND_NUMBER + arReadData(4)
-        intBMPsize = intBMPsize * SOUND_NUMBER + arReadData(3)
-        intBMPsize = intBMPsize * SOUND_NUMBER + arReadData(2)
+        intBMPsize = intBMPsize * 256 + arReadData(4)
+        intBMPsize = intBMPsize * 256 + arReadData(3)
+        intBMPsize = intBMPsize * 256 + arReadData(2)
 
         ' The size field in the header must match the real file length exactly, or the file is
         ' refused.
@@ -600,8 +600,8 @@ L0:
 
         ' The bit count is at bytes 28-29. Only 8-bit and 24-bit pass; 1-bit, 4-bit and everything
         ' else return early.
-        If (arReadData(28) = SOUND_STATE_BIT) AndAlso (arReadData(29) = 0) Then
-            intBMPbitcount = SOUND_STATE_BIT
+        If (arReadData(28) = 24) AndAlso (arReadData(29) = 0) Then
+            intBMPbitcount = 24
         ElseIf (arReadData(28) = 8) AndAlso (arReadData(29) = 0) Then
             intBMPbitcount = 8
         Else
@@ -611,13 +611,13 @@ L0:
 
         ' Height is at bytes 22-25 and width at bytes 18-21.
         intBMPheight = arReadData(25)
-        intBMPheight = intBMPheight * SOUND_NUMBER + arReadData(24)
-        intBMPheight = intBMPheight * SOUND_NUMBER + arReadData(23)
-        intBMPheight = intBMPheight * SOUND_NUMBER + arReadData(22)
+        intBMPheight = intBMPheight * 256 + arReadData(24)
+        intBMPheight = intBMPheight * 256 + arReadData(23)
+        intBMPheight = intBMPheight * 256 + arReadData(22)
         intBMPwidth = arReadData(21)
-        intBMPwidth = intBMPwidth * SOUND_NUMBER + arReadData(20)
-        intBMPwidth = intBMPwidth * SOUND_NUMBER + arReadData(19)
-        intBMPwidth = intBMPwidth * SOUND_NUMBER + arReadData(18)
+        intBMPwidth = intBMPwidth * 256 + arReadData(20)
+        intBMPwidth = intBMPwidth * 256 + arReadData(19)
+        intBMPwidth = intBMPwidth * 256 + arReadData(18)
 
         If intBMPbitcount = 8 Then
             ' Row length is rounded up to a multiple of 64 bytes. At width 240, 8-bit gives
@@ -651,9 +651,9 @@ L0:
         ' The pixel data offset is at bytes 10-13. The bytes between the 54-byte header and this
         ' offset are the palette.
         intBMPoffset = arReadData(13)
-        intBMPoffset = intBMPoffset * SOUND_NUMBER + arReadData(12)
-        intBMPoffset = intBMPoffset * SOUND_NUMBER + arReadData(11)
-        intBMPoffset = intBMPoffset * SOUND_NUMBER + arReadData(10)
+        intBMPoffset = intBMPoffset * 256 + arReadData(12)
+        intBMPoffset = intBMPoffset * 256 + arReadData(11)
+        intBMPoffset = intBMPoffset * 256 + arReadData(10)
 
         If intBMPbitcount = 8 Then
             strLineBuff = "const unsigned char arTestLUT[] = {" & vbCrLf

@@ -92,7 +92,7 @@ Public Class RX113_CPU
 
         ' Every address from ADR_TOP up is set to &HFF, the value all blank checks and page counts
         ' treat as empty.
-        For i = ADR_TOP To CLng(&HFFFFFF)
+        For i = ADR_TOP To &HFFFFFF
             intRom(i) = &HFF
         Next
         For i = 0 To 9
