@@ -141,11 +141,11 @@ KEKKA:
     End Sub
 
     Private Sub btnReadSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnReadSave.Click
-        saveCSV(0)
+        saveCSV(SAVE_CSV.FROM_RIG)
     End Sub
 
     Private Sub btnReadSaveX100_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnReadSaveX100.Click
-        saveCSVx100(0)
+        saveCSVx100(SAVE_CSV.FROM_RIG)
     End Sub
 
     ''' <summary>
@@ -157,7 +157,7 @@ KEKKA:
         Dim utf8EnBom = Encoding.GetEncoding("shift_jis")
         WriteText(Me.txtProgress, 0, "", "")
 
-        If mode = 0 Then
+        If mode = SAVE_CSV.FROM_RIG Then
             'Read from device
             strRx = _serialIo.SioSendData("AL~TESTREAD", 1000)
             ' An empty reply means the read failed. The save dialog is skipped, and the port is
@@ -183,9 +183,9 @@ KEKKA:
                 File.AppendAllText(strFileName, strFactTestSaveItemHeading + vbCrLf, utf8EnBom)
             End If
             'Add item
-            If mode = 0 Then
+            If mode = SAVE_CSV.FROM_RIG Then
                 File.AppendAllText(strFileName, strRx, utf8EnBom)
-            ElseIf mode = 1 Then
+            ElseIf mode = SAVE_CSV.FROM_ME_ONLY_CHECKED Then
                 File.AppendAllText(strFileName, UpdateResultString(), utf8EnBom)
             Else
                 File.AppendAllText(strFileName, GetAllTestResultString(), utf8EnBom)
@@ -210,7 +210,7 @@ KEKKA:
         Dim utf8EnBom = Encoding.GetEncoding("shift_jis")
         WriteText(Me.txtProgress, 0, "", "")
 
-        If mode = 0 Then
+        If mode = SAVE_CSV.FROM_RIG Then
             'Read from device
             strRx = _serialIo.SioSendData("AL~TESTREAD", 1000)
             If strRx = "" Then
@@ -234,9 +234,9 @@ KEKKA:
                 File.AppendAllText(strFileName, strFactTestSaveItemHeadingX100 + vbCrLf, utf8EnBom)
             End If
             'Add item
-            If mode = 0 Then
+            If mode = SAVE_CSV.FROM_RIG Then
                 File.AppendAllText(strFileName, strRx, utf8EnBom)
-            ElseIf mode = 1 Then
+            ElseIf mode = SAVE_CSV.FROM_ME_ONLY_CHECKED Then
                 File.AppendAllText(strFileName, UpdateResultStringX100(), utf8EnBom)
             Else
                 File.AppendAllText(strFileName, GetAllTestResultStringX100(), utf8EnBom)
@@ -293,11 +293,11 @@ KEKKA:
     End Sub
 
     Private Sub btnSave_Click(sender As Object, e As EventArgs) Handles btnSave.Click
-        saveCSV(2)
+        saveCSV(SAVE_CSV.FROM_ME_ALL)
     End Sub
 
     Private Sub btnSaveX100_Click(sender As Object, e As EventArgs) Handles btnSaveX100.Click
-        saveCSVx100(2)
+        saveCSVx100(SAVE_CSV.FROM_ME_ALL)
     End Sub
 
     Private Sub ReadFromX100AndPutOnMe()

@@ -103,7 +103,7 @@ Partial Public Class Form1
             TxLength = 512
         End If
 
-        If intTestMode = 1 Or intTestMode = 3 Then
+        If intTestMode = TxRxTest.Tx Or intTestMode = TxRxTest.TR_Tx Then
             sio2.SioSendBinData(TxBuff, RxBuff, TxLength, 0, 3000)
         Else
             sio3.SioSendBinData(TxBuff, RxBuff, TxLength, 0, 3000)
@@ -121,7 +121,7 @@ Partial Public Class Form1
         txtTestCounter.Text = intTxCounter & " / " & intRxCounter
 
         '検査中
-        If intTestMode >= 1 And intTestMode <= 4 Then
+        If intTestMode >= TxRxTest.Tx And intTestMode <= TxRxTest.TR_Rx Then
             '遅れが無いかを確認
             If intTxCounter - intRxCounter > Val(txtMaxDelay.Text) Then
                 '最大遅延となった最初の時のみ処理する
@@ -149,13 +149,13 @@ Partial Public Class Form1
                         ' Black fore color means no verdict yet. Once the color changes, later
                         ' ticks skip both the delay check and the data check.
                         txtTestStatus.ForeColor = Color.Red
-                        If intTestMode = 1 Then
+                        If intTestMode = TxRxTest.Tx Then
                             txtTestStatus.Text = "送信ＮＧ(遅延)"
-                        ElseIf intTestMode = 2 Then
+                        ElseIf intTestMode = TxRxTest.Rx Then
                             txtTestStatus.Text = "受信ＮＧ(遅延)"
-                        ElseIf intTestMode = 3 Then
+                        ElseIf intTestMode = TxRxTest.TR_Tx Then
                             txtTestStatus.Text = "送受信の送信ＮＧ(遅延)"
-                        ElseIf intTestMode = 4 Then
+                        ElseIf intTestMode = TxRxTest.TR_Rx Then
                             txtTestStatus.Text = "送受信の受信ＮＧ(遅延)"
                         End If
                         System.Media.SystemSounds.Asterisk.Play()
@@ -194,7 +194,7 @@ Partial Public Class Form1
         ' Reads from the port opposite the one Timer3_Tick sends on. Modes 1 and 3 send on sio2
         ' and read on sio3, other modes the reverse, so the data has to pass through both
         ' transceivers.
-        If intTestMode = 1 Or intTestMode = 3 Or intTestMode = 12 Then
+        If intTestMode = TxRxTest.Tx Or intTestMode = TxRxTest.TR_Tx Or intTestMode = TxRxTest.RxOnly Then
             sio = sio3
         Else
             sio = sio2
@@ -254,13 +254,13 @@ Partial Public Class Form1
                         Timer3.Enabled = chkL
                     Else
                         txtTestStatus.ForeColor = Color.Red
-                        If intTestMode = 1 Then
+                        If intTestMode = TxRxTest.Tx Then
                             txtTestStatus.Text = "送信ＮＧ(欠落)"
-                        ElseIf intTestMode = 2 Then
+                        ElseIf intTestMode = TxRxTest.Rx Then
                             txtTestStatus.Text = "受信ＮＧ(欠落)"
-                        ElseIf intTestMode = 3 Then
+                        ElseIf intTestMode = TxRxTest.TR_Tx Then
                             txtTestStatus.Text = "送受信の送信ＮＧ(欠落)"
-                        ElseIf intTestMode = 4 Then
+                        ElseIf intTestMode = TxRxTest.TR_Rx Then
                             txtTestStatus.Text = "送受信の受信ＮＧ(欠落)"
                         Else
                             ' Modes outside 1-4, e.g. 12, are single-receive runs. Timer3_Tick
@@ -287,13 +287,13 @@ Partial Public Class Form1
                         ' The test passes once intRxCounter reaches txtPassBorder. Val gives 0 for
                         ' non-numeric text, so the first good packet would then pass.
                         txtTestStatus.ForeColor = Color.Blue
-                        If intTestMode = 1 Then
+                        If intTestMode = TxRxTest.Tx Then
                             txtTestStatus.Text = "送信ＯＫ"
-                        ElseIf intTestMode = 2 Then
+                        ElseIf intTestMode = TxRxTest.Rx Then
                             txtTestStatus.Text = "受信ＯＫ"
-                        ElseIf intTestMode = 3 Then
+                        ElseIf intTestMode = TxRxTest.TR_Tx Then
                             txtTestStatus.Text = "送受信の送信ＯＫ"
-                        ElseIf intTestMode = 4 Then
+                        ElseIf intTestMode = TxRxTest.TR_Rx Then
                             txtTestStatus.Text = "送受信ＯＫ"
                         Else
                             txtTestStatus.Text = "単独受信ＯＫ"
@@ -303,9 +303,9 @@ Partial Public Class Form1
                         End If
                         ' Mode 3 is the send leg. After it passes, the receive leg starts as mode
                         ' 4 after 2 s.
-                        If intTestMode = 3 Then
+                        If intTestMode = TxRxTest.TR_Tx Then
                             Wait(2000)
-                            StartDataTest(4, "送受信検査の受信")
+                            StartDataTest(TxRxTest.TR_Rx, "送受信検査の受信")
                         Else
                             System.Media.SystemSounds.Asterisk.Play()
                             Wait(1200)

@@ -568,11 +568,11 @@ FIN_:
 
         ' The test mode passed on is 2 for receive, 3 for transmit/receive and 1 for transmit.
         If eventSender.name = btnRxTest.Name OrElse eventSender.name = btnRxTestSTJR.Name OrElse eventSender.name = btnRxTestSTJRT.Name Then
-            StartDataTest(2, "受信検査")
+            StartDataTest(TxRxTest.Rx, "受信検査")
         ElseIf eventSender.name = btnTxRxTest.Name OrElse eventSender.name = btnTxRxTestSTJRT.Name Then
-            StartDataTest(3, "送受信検査の送信")
+            StartDataTest(TxRxTest.TR_Tx, "送受信検査の送信")
         ElseIf eventSender.name = btnTxTestSTJRT.Name OrElse eventSender.name = btnTxTest.Name Then
-            StartDataTest(1, "送信検査")
+            StartDataTest(TxRxTest.Tx, "送信検査")
         End If
 
         Exit Sub
