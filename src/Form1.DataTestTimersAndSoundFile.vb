@@ -726,7 +726,7 @@ exit0:
                 SoundReadState(7 + jCount - 1) = CByte(Asc(Mid(RdTitle, jCount, 1)) And &HFF&)
             Next
         End If
-        SoundReadState(17) = CByte(((wkChk >> SOUND_STATE_BIT) And &HFF&))     '比べ
+        SoundReadState(17) = CByte(((wkChk >> 24) And &HFF&))     '比べ
         SoundReadState(18) = CByte(((wkChk >> 16) And &HFF&))       '比べ
         SoundReadState(19) = CByte(((wkChk >> 8) And &HFF&))        '比べ
         SoundReadState(20) = CByte(wkChk And &HFF&)             '比べ
