@@ -800,15 +800,15 @@ err_set:
         Next
 
         ' 16,777,216 = 2^24, the range of the 3-byte offsets in status records.
-        For Index = 0 To 16777215            'Voiceデータ
+        For Index = 0 To SOUND_MAX_SIZE - 1            'Voiceデータ
             SoundWriteData(Index) = 0
         Next
 
-        For Index = 0 To 16777215            'ACCデータ
+        For Index = 0 To SOUND_MAX_SIZE - 1            'ACCデータ
             SoundReadData(Index) = 0
         Next
 
-        For Index = 0 To 23             'ACC情報
+        For Index = 0 To SOUND_STATE_BIT - 1             'ACC情報
             SoundReadState(Index) = 0
         Next
 

@@ -16,7 +16,7 @@ Partial Public Class Form1
 	Private Const SOUND_MAX_SIZE As Integer = &H1000000
 	
 	Dim SoundWriteData() As Byte
-	Dim SoundReadData(16777215) As Byte
+	Dim SoundReadData(SOUND_MAX_SIZE - 1) As Byte
 	Dim SoundReadState(SOUND_STATE_BIT - 1) As Byte
 	Dim SoundFileState(,) As Byte
 	''' <summary>
