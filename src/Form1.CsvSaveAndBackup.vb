@@ -153,8 +153,7 @@ KEKKA:
     ''' appends GetAllTestResultString.
     ''' </summary>
     Private Sub saveCSV(mode As Integer) 'Integerモードは0, 1, 2 (読み出して保存のモード、読み出して検査成功した項目を保存するモード、保存済み内部変数を保存するモード)
-        ' Despite the variable name, the files are written in Shift-JIS.
-        Dim utf8EnBom = Encoding.GetEncoding("shift_jis")
+        Dim sjisEnc = Encoding.GetEncoding("shift_jis")
         WriteText(Me.txtProgress, 0, "", "")
 
         If mode = SAVE_CSV.FROM_RIG Then
@@ -180,20 +179,20 @@ KEKKA:
             ' one more row under its heading.
             If Not File.Exists(strFileName) Then
                 'Add heading text
-                File.AppendAllText(strFileName, strFactTestSaveItemHeading + vbCrLf, utf8EnBom)
+                File.AppendAllText(strFileName, strFactTestSaveItemHeading + vbCrLf, sjisEnc)
             End If
             'Add item
             If mode = SAVE_CSV.FROM_RIG Then
-                File.AppendAllText(strFileName, strRx, utf8EnBom)
+                File.AppendAllText(strFileName, strRx, sjisEnc)
             ElseIf mode = SAVE_CSV.FROM_ME_ONLY_CHECKED Then
-                File.AppendAllText(strFileName, UpdateResultString(), utf8EnBom)
+                File.AppendAllText(strFileName, UpdateResultString(), sjisEnc)
             Else
-                File.AppendAllText(strFileName, GetAllTestResultString(), utf8EnBom)
+                File.AppendAllText(strFileName, GetAllTestResultString(), sjisEnc)
             End If
 
             ' The row terminator is written separately, so the appended result text needs no
             ' trailing line break.
-            File.AppendAllText(strFileName, vbCrLf, utf8EnBom)
+            File.AppendAllText(strFileName, vbCrLf, sjisEnc)
             WriteText(Me.txtProgress, 1, "Saved successfully", "保存しました")
         Catch ex As Exception
             WriteText(Me.txtProgress, 2, "Data save failed.", "データの保存に失敗しました")
@@ -207,7 +206,7 @@ KEKKA:
     End Sub
 
     Private Sub saveCSVx100(mode As Integer)
-        Dim utf8EnBom = Encoding.GetEncoding("shift_jis")
+        Dim sjisEnc = Encoding.GetEncoding("shift_jis")
         WriteText(Me.txtProgress, 0, "", "")
 
         If mode = SAVE_CSV.FROM_RIG Then
@@ -231,18 +230,18 @@ KEKKA:
             ' Same as saveCSV, but with the X100 heading and result strings.
             If Not File.Exists(strFileName) Then
                 'Add heading text
-                File.AppendAllText(strFileName, strFactTestSaveItemHeadingX100 + vbCrLf, utf8EnBom)
+                File.AppendAllText(strFileName, strFactTestSaveItemHeadingX100 + vbCrLf, sjisEnc)
             End If
             'Add item
             If mode = SAVE_CSV.FROM_RIG Then
-                File.AppendAllText(strFileName, strRx, utf8EnBom)
+                File.AppendAllText(strFileName, strRx, sjisEnc)
             ElseIf mode = SAVE_CSV.FROM_ME_ONLY_CHECKED Then
-                File.AppendAllText(strFileName, UpdateResultStringX100(), utf8EnBom)
+                File.AppendAllText(strFileName, UpdateResultStringX100(), sjisEnc)
             Else
-                File.AppendAllText(strFileName, GetAllTestResultStringX100(), utf8EnBom)
+                File.AppendAllText(strFileName, GetAllTestResultStringX100(), sjisEnc)
             End If
 
-            File.AppendAllText(strFileName, vbCrLf, utf8EnBom)
+            File.AppendAllText(strFileName, vbCrLf, sjisEnc)
             WriteText(Me.txtProgress, 1, "Saved successfully", "保存しました")
         Catch ex As Exception
             WriteText(Me.txtProgress, 2, "Data save failed.", "データの保存に失敗しました")
